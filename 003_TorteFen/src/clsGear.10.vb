@@ -532,7 +532,7 @@ Partial Friend Class clsGear
                 .WriteAttributeString(("StartTangente"), DblToStdStr(E1.StartTangente))
                 .WriteAttributeString(("EndTangente"), DblToStdStr(E1.EndTangente))
                 ' Each involute point is written together with its tangent vector.
-                For Each pv In E1.PVList
+                For Each pv As Point3d_Vector3d In E1.PVList
                     .WriteStartElement(("Point3d_Vector3d"))
                     .WriteAttributeString(("Point3d.x"), DblToStdStr(pv.P.x))
                     .WriteAttributeString(("Point3d.y"), DblToStdStr(pv.P.y))
@@ -558,7 +558,7 @@ Partial Friend Class clsGear
             ElseIf TypeOf objEntity Is GearLines Then
                 Dim L2 As GearLines = objEntity
                 .WriteStartElement(("GearLines"))
-                For Each pv In L2.PVList
+                For Each pv As Point3d_Vector3d In L2.PVList
                     .WriteStartElement(("Point3d_Vector3d"))
                     .WriteAttributeString(("Point3d.x"), DblToStdStr(pv.P.x))
                     .WriteAttributeString(("Point3d.y"), DblToStdStr(pv.P.y))

@@ -14,9 +14,9 @@ Partial Friend Class clsGear
 
         ' The key is passed through ParaGet first, so the cases below match its output rather than
         ' the caller's spelling. The bracketed form is the key that the profile setting calls use.
+        Dim d_Val1 As Double = ValGetDbl(s_Para)
         s_Para = ParaGet(s_Para)
         Dim s_Para1 As String = "(" & s_Para & ")"
-        Dim d_Val1 As Double = ValGetDbl(s_Para)
 
         ' The value is stored only when it differs from what ValGetDbl currently reports for the
         ' key. Repeating a value therefore does nothing, and it does not push a profile setting

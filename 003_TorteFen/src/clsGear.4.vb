@@ -125,15 +125,6 @@ Partial Friend Class clsGear
             Dim s_GPV As String = GetDicStrVal(dic, "ControlParameter", "ProfileParameter1") + GetDicStrVal(dic, "ControlParameter", "ProfileParameter2") + GetDicStrVal(dic, "ControlParameter", "ProfileParameter3")
             s_GPV = StrReverse(s_GPV.TrimStart(";").TrimEnd(";")).Replace(";", ")(")
             If s_GPV.Length > 0 Then s_GPV = "(" & s_GPV & ")"
-            If mi_GT <> 0 Then
-                ' Only one direction runs. If any "e" is present, every "e" becomes "s", so "(eb)"
-                ' turns into "(sb)" as well and the "s" branch is skipped.
-                If s_GPV.IndexOf("e") > -1 Then
-                    s_GPV = s_GPV.Replace("e", "s")
-                ElseIf s_GPV.IndexOf("s") > -1 Then
-                    s_GPV = s_GPV.Replace("s", "e")
-                End If
-            End If
             ValPut("gpv", s_GPV, False)
             ValPut("x", GetDicStrVal(dic, "ProfileModification", "x"), False)
             ValPut("s", GetDicStrVal(dic, "ProfileModification", "s"), False)
@@ -169,17 +160,12 @@ Partial Friend Class clsGear
 
             Dim s_Dar As String = String.Empty
             Dim s_Daf As String = String.Empty
-            ' For mi_GT other than 0 the Sub2 and Sub3 sources swap between the outer and root
-            ' sides. Example: "f;r" from the outer source becomes "dafd;dafa;dar".
-            If mi_GT = 0 Then
+            ' Example: "f;r" from the outer source becomes "dafd;dafa;dar". For an internal gear
+            ' ValPut "gpbc" exchanges the sides, as ParaGet does for the values.
                 s_Dar = GetDicStrVal(dic, "ControlParameter", "ExtraParameterSub2").Replace("f", "dafd;dafa").Replace("r", "dar")
                 ' Keep "f" replaced before "r". "dfr" contains "f", so the other order would
                 ' expand the "f" inside "dfr" again. Example: "f;r" becomes "dffd;dffa;dfr".
                 s_Daf = GetDicStrVal(dic, "ControlParameter", "ExtraParameterSub3").Replace("f", "dffd;dffa").Replace("r", "dfr")
-            Else
-                s_Dar = GetDicStrVal(dic, "ControlParameter", "ExtraParameterSub3").Replace("f", "dafd;dafa").Replace("r", "dar")
-                s_Daf = GetDicStrVal(dic, "ControlParameter", "ExtraParameterSub2").Replace("f", "dffd;dffa").Replace("r", "dfr")
-            End If
 
             Dim s_GPC As String = s_Dar & s_Daf
             s_GPC = StrReverse(s_GPC.TrimStart(";").TrimEnd(";")).Replace(";", ")(")
@@ -458,10 +444,10 @@ Partial Friend Class clsGear
         ms_ErrVar = "" : ms_ErrDes = "" : mb_GS = False
         GearReset(2)
 
-        ' With mi_GT = 0, m is the entered value and 1/m is derived; otherwise 1/m is entered and
+        ' With mi_GStd = 0, m is the entered value and 1/m is derived; otherwise 1/m is entered and
         ' m is derived.
         If StdStrPFind(ms_GP, "(m)") > -1 Then
-            If mi_GT = 0 Then
+            If mi_GStd = 0 Then
                 md_1m = Reciprocal(md_m)
             Else
                 md_m = Reciprocal(md_1m)
@@ -497,11 +483,11 @@ Partial Friend Class clsGear
         s_P = "(m)" : s_V = "m"
         If StdStrPFind(ms_GP, s_P) > -1 Then
             ' Bounds: m has an exclusive lower and inclusive upper bound; z is inclusive at both
-            ' ends; a is exclusive at both ends; d and db have exclusive lower bounds. For mi_GT
+            ' ends; a is exclusive at both ends; d and db have exclusive lower bounds. For mi_GStd
             ' other than 0 the message shows the m bounds as reciprocals.
             If Not (md_LmMin < md_m And md_m <= md_LmMax) Then
                 ms_ErrVar = s_V
-                If mi_GT = 0 Then
+                If mi_GStd = 0 Then
                     ms_ErrDes = DblToStdStr(md_LmMin) + " < " + s_V + " <= " + DblToStdStr(md_LmMax)
                 Else
                     ms_ErrDes = DblToStdStr(Reciprocal(md_LmMin)) + " < 1/" + s_V + " <= " + DblToStdStr(Reciprocal(md_LmMax))

@@ -257,7 +257,7 @@ Partial Friend Class clsGear
 		ld_alphaeb_max = pd_LebMax / pd_db
 		ld_alphaeb_min = pd_LebMin / pd_db
 		
-		ld_rm = pd_rdm / 2 * System.Math.Sin(ld_phi / 2)
+		ld_rm = pd_rdm / (2 * System.Math.Sin(ld_phi / 2))
 		
 		' Cal_rd_rdm takes ArcCos(db/(2·rm)) and the square root of rm² - (db/2)², both undefined
 		' for rm < db/2. The outputs then stay unchanged.

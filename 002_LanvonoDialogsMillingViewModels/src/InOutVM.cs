@@ -7,6 +7,7 @@ using Lanvono.Dialogs.Common.ViewModels;
 using Lanvono.Peps.PepsSettings;
 
 using MillingParamsDotNet;
+using Parameter = MillingParamsDotNet.IExpertDialogData;
 
 namespace Lanvono.Dialogs.Milling.ViewModels
 {

@@ -75,7 +75,7 @@ namespace PepsApi
             return new Dictionary<string, string>();
         }
 
-        internal static double Number(string text) { return double.Parse(text, CultureInfo.InvariantCulture); }
+        internal static double Number(string text) { return double.Parse(text, NumberStyles.Float, CultureInfo.InvariantCulture); }
     }
 
     public static unsafe class ExpertParameterSectionMethods

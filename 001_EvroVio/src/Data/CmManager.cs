@@ -538,6 +538,26 @@ namespace EvroVio.Data
         }
 
         /// <summary>
+        /// Whether the local CodeMeter runtime runs as a network licence server. Any failure reads
+        /// as not a LAN server.
+        /// </summary>
+        public bool IsLanServer()
+        {
+            try
+            {
+                CodeMeter.HCMSysEntry cmSubsystem = this.GetHandleSubsystem(new CmServer("localhost"));
+                var system = (CodeMeter.CmSystem)this._cmApi.CmGetInfo(cmSubsystem, CodeMeter.CmGetInfoOption.System);
+                _cmApi.CmRelease(cmSubsystem);
+                return system != null && system.LanServer;
+            }
+            catch (Exception e)
+            {
+                _logger.Debug(" ! LAN server state not read: " + e.Message);
+                return false;
+            }
+        }
+
+        /// <summary>
         /// Checks if a specific dongle is connected
         /// </summary>
         /// <param name="container"></param>

@@ -22,7 +22,11 @@ namespace EvroVio
                 // is created.
                 Application.EnableVisualStyles();
                 Application.SetCompatibleTextRenderingDefault(false);
-                Application.Run(new Main_Form());
+                // Mono runs no timer while the form handed to Run is held invisible, so the splash
+                // would never close: the loop runs without a main form and ends when it closes.
+                Main_Form mainForm = new Main_Form();
+                mainForm.FormClosed += (sender, e) => Application.ExitThread();
+                Application.Run();
             }
             catch (Exception exception)
             {

@@ -112,6 +112,8 @@ Partial Class uctrlGear
                     ' Flow layout lets the buttons wrap to another row when the strip is narrow.
                     .LayoutStyle = ToolStripLayoutStyle.Flow
                     .RenderMode = ToolStripRenderMode.System
+                    ' Mono's system renderer paints a transparent strip black; take the parent's colour.
+                    .BackColor = .Parent.BackColor
                     .ImageScalingSize = New Size(24, 24)
                     .TabStop = True
 

@@ -230,6 +230,10 @@ Partial Friend Class uctrlGear
     ''' <param name="iGearTextMode">1: Metric only; 0: Integer only; 2: Hybrid</param>
     Public Sub LayoutRefresh(iGearTextMode As Integer)
         Try
+            m_GearTextMode = iGearTextMode
+            For Each KeyVal In m_Label
+                KeyVal.Value.Text = GetText(KeyVal.Key.Substring(3), 0)
+            Next
             '--------update expandable gbx unfold panel layout---------------
             If iGearTextMode <> 0 Then
                 For Each pair In m_UltraExpandableGroupBox
@@ -285,11 +289,11 @@ Partial Friend Class uctrlGear
             success = p_Gear.GearDrawEntities(o_Gear)
         End If
         If success Then
-            RaiseEvent GearDraw(o_Gear, p_Gear.ParaStatus, p_Gear.ValGetStdStr("errval"), p_Gear.ValGetStdStr("errdes"))
+            RaiseEvent GearDraw(o_Gear, p_Gear.ParaStatus, p_Gear.ValGetStdStr("errvar"), p_Gear.ValGetStdStr("errdes"))
         Else
             ' The event fires on failure as well, with no gear, so the host can still show the
             ' error value and description.
-            RaiseEvent GearDraw(Nothing, p_Gear.ParaStatus, p_Gear.ValGetStdStr("errval"), p_Gear.ValGetStdStr("errdes"))
+            RaiseEvent GearDraw(Nothing, p_Gear.ParaStatus, p_Gear.ValGetStdStr("errvar"), p_Gear.ValGetStdStr("errdes"))
         End If
         Return success
     End Function

@@ -164,27 +164,29 @@ Public Class GearCalcTests
 
     <Fact>
     Public Sub GeometryBuild_ClosedOutline_InvoluteWithinTolerance()
-        Dim g = NewGear(2, 20, x:=0.25)
-        Put(g, "dar", 0.3) : Put(g, "dfr", 0.5)
-        Dim o As New gears_obj
-        Assert.True(g.GearGeoCal(o, 0))
-        Assert.True(g.GearDrawEntities(o))
-        Dim ents = o.DrawEntities
-        Assert.Equal(40, ents.Where(Function(e) TypeOf e Is GearEvolute).Count())
-        For n = 0 To ents.Count - 1
-            Assert.True(Dist(Ends(ents(n))(1), Ends(ents((n + 1) Mod ents.Count))(0)) < 0.000001, "gap after entity " & n)
-        Next
-        ' Each chord of the involute x = rb (cos t + t sin t), y = rb (sin t - t cos t) stays
-        ' within the tolerance of the curve.
-        Dim rb = Num(g, "db") / 2, tol = o.P.d_EvTol
-        Dim pts = o.tco_EvoluteList
-        Assert.True(pts.Count > 3)
-        For n = 0 To pts.Count - 2
-            Dim p = pts(n).P, q = pts(n + 1).P
-            Dim tm = (Math.Sqrt((p.x ^ 2 + p.y ^ 2) / rb ^ 2 - 1) + Math.Sqrt((q.x ^ 2 + q.y ^ 2) / rb ^ 2 - 1)) / 2
-            Dim mx = rb * (Math.Cos(tm) + tm * Math.Sin(tm)), my = rb * (Math.Sin(tm) - tm * Math.Cos(tm))
-            Dim dev = Math.Abs((q.x - p.x) * (my - p.y) - (q.y - p.y) * (mx - p.x)) / Dist(p, q)
-            Assert.True(dev <= tol * 1.05, "chord " & n & " deviates " & dev)
+        For Each gt In {1, 0}
+            Dim g = NewGear(2, 20 + 30 * gt, gt, x:=0.25)
+            Put(g, "dar", 0.3) : Put(g, "dfr", 0.5)
+            Dim o As New gears_obj
+            Assert.True(g.GearGeoCal(o, 0))
+            Assert.True(g.GearDrawEntities(o))
+            Dim ents = o.DrawEntities
+            Assert.Equal(CInt(2 * o.P.d_z), ents.Where(Function(e) TypeOf e Is GearEvolute).Count())
+            For n = 0 To ents.Count - 1
+                Assert.True(Dist(Ends(ents(n))(1), Ends(ents((n + 1) Mod ents.Count))(0)) < 0.000001, "gt " & gt & ": gap after entity " & n)
+            Next
+            ' Each chord of the involute x = rb (cos t + t sin t), y = rb (sin t - t cos t) stays
+            ' within the tolerance of the curve.
+            Dim rb = Num(g, "db") / 2, tol = o.P.d_EvTol
+            Dim pts = o.tco_EvoluteList
+            Assert.True(pts.Count > 3)
+            For n = 0 To pts.Count - 2
+                Dim p = pts(n).P, q = pts(n + 1).P
+                Dim tm = (Math.Sqrt((p.x ^ 2 + p.y ^ 2) / rb ^ 2 - 1) + Math.Sqrt((q.x ^ 2 + q.y ^ 2) / rb ^ 2 - 1)) / 2
+                Dim mx = rb * (Math.Cos(tm) + tm * Math.Sin(tm)), my = rb * (Math.Sin(tm) - tm * Math.Cos(tm))
+                Dim dev = Math.Abs((q.x - p.x) * (my - p.y) - (q.y - p.y) * (mx - p.x)) / Dist(p, q)
+                Assert.True(dev <= tol * 1.05, "chord " & n & " deviates " & dev)
+            Next
         Next
     End Sub
 

@@ -103,32 +103,7 @@ namespace WibuLcGatewayApi
         /// </summary>
         public bool RegisterCmActLicense(string lif, out string serial)
         {
-            serial = "";
-            HCMSysEntry hsys = _api.CmAccess2(CmAccessOption.Local, new CmAccess2());
-            if (hsys == null)
-            {
-                return false;
-            }
-            try
-            {
-                CmBoxInfo box = _api.CmActLicenseRegister(hsys, Convert.FromBase64String(lif));
-                if (box == null)
-                {
-                    _logger.Debug("   CodeMeter: registering the CmActLicense failed (error " + _api.CmGetLastErrorCode2() + ")");
-                    return false;
-                }
-                serial = box.BoxMask + "-" + box.SerialNumber;
-                return true;
-            }
-            catch (FormatException e)
-            {
-                _logger.Debug("   " + e.Message);
-                return false;
-            }
-            finally
-            {
-                _api.CmRelease(hsys);
-            }
+            return ApplyLocally(lif, _api.CmActLicenseRegister, "registering the CmActLicense failed", out serial);
         }
 
         /// <summary>
@@ -167,7 +142,16 @@ namespace WibuLcGatewayApi
         /// </summary>
         public bool SetRemoteUpdate(string update, out string reply)
         {
-            reply = "";
+            return ApplyLocally(update, _api.CmSetRemoteUpdateBuffer, "the remote update was not applied", out reply);
+        }
+
+        /// <summary>
+        /// Hands the Base64 data to the local CodeMeter runtime and gives back the "mask-serial" of
+        /// the container it went to.
+        /// </summary>
+        private bool ApplyLocally(string base64, Func<HCMSysEntry, byte[], CmBoxInfo> apply, string failure, out string serial)
+        {
+            serial = "";
             HCMSysEntry hsys = _api.CmAccess2(CmAccessOption.Local, new CmAccess2());
             if (hsys == null)
             {
@@ -175,13 +159,13 @@ namespace WibuLcGatewayApi
             }
             try
             {
-                CmBoxInfo box = _api.CmSetRemoteUpdateBuffer(hsys, Convert.FromBase64String(update));
+                CmBoxInfo box = apply(hsys, Convert.FromBase64String(base64));
                 if (box == null)
                 {
-                    _logger.Debug("   CodeMeter: the remote update was not applied (error " + _api.CmGetLastErrorCode2() + ")");
+                    _logger.Debug("   CodeMeter: " + failure + " (error " + _api.CmGetLastErrorCode2() + ")");
                     return false;
                 }
-                reply = box.BoxMask + "-" + box.SerialNumber;
+                serial = box.BoxMask + "-" + box.SerialNumber;
                 return true;
             }
             catch (FormatException e)

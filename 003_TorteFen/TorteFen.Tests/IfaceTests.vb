@@ -4,15 +4,24 @@ Imports TorteFen
 ''' <summary>Issue "TorteFen in the CAD host": the host's calls Iface.Open and Iface.Close.</summary>
 Public Class IfaceTests
 
-    ''' <summary>Runs the action inside the modal dialog that Iface.Open shows; returns Open's result.</summary>
+    ''' <summary>Runs the action inside the modal dialog that Iface.Open shows, which is closed afterwards in any case; returns Open's result.</summary>
     Private Shared Function OpenAndDo(action As Action(Of dlgGear)) As Integer
         Dim t As New Timer With {.Interval = 300}
+        Dim err As Exception = Nothing
         AddHandler t.Tick, Sub()
                                t.Stop()
-                               action(Application.OpenForms.OfType(Of dlgGear)().Single())
+                               Try
+                                   action(Application.OpenForms.OfType(Of dlgGear)().Single())
+                               Catch ex As Exception
+                                   err = ex
+                               Finally
+                                   Iface.Close("")
+                               End Try
                            End Sub
         t.Start()
-        Return Iface.Open("")
+        Dim result As Integer = Iface.Open("")
+        If err IsNot Nothing Then Throw New Exception("in the dialog", err)
+        Return result
     End Function
 
     <Fact>

@@ -17,6 +17,13 @@ Friend Module DialogHost
         Directory.CreateDirectory(key)
         File.WriteAllText(Path.Combine(key, "values.xml"), "<values><value name=""Common Documents"" type=""string"">" & Root & "/docs</value></values>")
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Root, "registry"))
+        ' The program runs with MONO_IOMAP=all (start.sh), which makes the user folder "User\name"
+        ' the folder User/name; this run has no MONO_IOMAP, so both spellings name one folder.
+        Dim appDir As String = clsGlobal.ComDocsAppDir()
+        Dim userDir As String = Path.Combine(appDir, "User", Environment.UserName)
+        Directory.CreateDirectory(userDir)
+        Dim link As String = Path.Combine(appDir, "User\" & Environment.UserName)
+        If Not Directory.Exists(link) Then Process.Start("ln", "-s """ & userDir & """ """ & link & """").WaitForExit()
     End Sub
 
     ''' <summary>A new empty command record file, named to the stand-in.</summary>

@@ -25,7 +25,7 @@ namespace MillingParamsDotNet.Tests
             IExpertDialogData hs = new ExpertParameter(OperationType.OT2DHIGHSPEEDROUGH);
             Assert.Equal(-12.5, hs.GetDouble("w_depth"));
             Assert.Equal(1.5, hs.GetDouble("w_adaptive_roughing_link_threshold_factor"));
-            Assert.Equal("2", hs.GetString("i_cur_mach_type"));
+            Assert.Equal(2, hs.GetDouble("i_cur_mach_type"));
             Assert.False(hs.ExistsKey("w_ramp_length_percent"));
 
             IExpertDialogData pocket = new ExpertParameter(OperationType.OT2DPOCKET);

@@ -89,7 +89,6 @@ namespace PepsApi
         private static Dictionary<string, string> Keys(ExpertParameterSection* s) { return Memory.State<Dictionary<string, string>>(s); }
 
         public static bool ExistsKey(ExpertParameterSection* s, string key) { return Keys(s).ContainsKey(key); }
-        public static string GetString(ExpertParameterSection* s, string key) { string v; return Keys(s).TryGetValue(key, out v) ? v : null; }
         public static void SetString(ExpertParameterSection* s, string key, string value) { Keys(s)[key] = value; }
         public static void RemoveKey(ExpertParameterSection* s, string key) { Keys(s).Remove(key); }
         /// <summary>Values are text; numbers are read and written with a decimal point.</summary>

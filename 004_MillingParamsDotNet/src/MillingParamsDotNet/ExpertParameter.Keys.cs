@@ -14,13 +14,6 @@ namespace MillingParamsDotNet
             return tRes;
         }
 
-        public unsafe string GetString(string key)
-        {
-            string tRes = PepsApi.ExpertParameterSectionMethods.GetString(dict, key);
-            GC.KeepAlive(this);
-            return tRes;
-        }
-
         public unsafe void SetString(string key, string value)
         {
             PepsApi.ExpertParameterSectionMethods.SetString(dict, key, value);

@@ -7,7 +7,6 @@ namespace MillingParamsDotNet
     public interface IExpertDialogData
     {
         bool ExistsKey(string key);
-        string GetString(string key);
         void SetString(string key, string value);
         void SetInt(string key, int value);
         /// <summary>null when the key is missing.</summary>

@@ -1,7 +1,7 @@
 // Stand-in for the License Central gateway, the licence portal's HTTP/JSON web service. It serves
 // on 127.0.0.1 only, at the port of the appSetting "port" (or the first argument), and answers
-// ticket information from the JSON file of the appSetting "ticketData" (or the second argument),
-// read anew for each request. That file maps each ticket number to its result:
+// ticket information from the JSON file of the appSetting "ticketData", read anew for each
+// request. That file maps each ticket number to its result:
 //   { "AAAAA-BBBBB-CCCCC-DDDDD-EEEEE": { "cmcontainertypes": [ { "id", "firmcode", "cmactid", "name" } ],
 //       "tickets": [ { "ticket", "tempblocked", "licenses": [ { "id", "itemid", "name", "cmcontainer", "actionmask" } ] } ],
 //       "cmcontainers": [ { "cmserial", "firmcode" } ] } }
@@ -24,7 +24,7 @@ namespace LicenseCentralGateway
         static void Main(string[] args)
         {
             string port = args.Length > 0 ? args[0] : ConfigurationManager.AppSettings["port"];
-            string dataFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, args.Length > 1 ? args[1] : ConfigurationManager.AppSettings["ticketData"]);
+            string dataFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ConfigurationManager.AppSettings["ticketData"]);
             HttpListener listener = new HttpListener();
             listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
             listener.Start();

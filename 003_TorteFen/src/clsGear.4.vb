@@ -162,10 +162,10 @@ Partial Friend Class clsGear
             Dim s_Daf As String = String.Empty
             ' Example: "f;r" from the outer source becomes "dafd;dafa;dar". For an internal gear
             ' ValPut "gpbc" exchanges the sides, as ParaGet does for the values.
-                s_Dar = GetDicStrVal(dic, "ControlParameter", "ExtraParameterSub2").Replace("f", "dafd;dafa").Replace("r", "dar")
-                ' Keep "f" replaced before "r". "dfr" contains "f", so the other order would
-                ' expand the "f" inside "dfr" again. Example: "f;r" becomes "dffd;dffa;dfr".
-                s_Daf = GetDicStrVal(dic, "ControlParameter", "ExtraParameterSub3").Replace("f", "dffd;dffa").Replace("r", "dfr")
+            s_Dar = GetDicStrVal(dic, "ControlParameter", "ExtraParameterSub2").Replace("f", "dafd;dafa").Replace("r", "dar")
+            ' Keep "f" replaced before "r". "dfr" contains "f", so the other order would
+            ' expand the "f" inside "dfr" again. Example: "f;r" becomes "dffd;dffa;dfr".
+            s_Daf = GetDicStrVal(dic, "ControlParameter", "ExtraParameterSub3").Replace("f", "dffd;dffa").Replace("r", "dfr")
 
             Dim s_GPC As String = s_Dar & s_Daf
             s_GPC = StrReverse(s_GPC.TrimStart(";").TrimEnd(";")).Replace(";", ")(")

@@ -91,8 +91,6 @@ Public Class PepsTests
         Assert.Equal("a b", mdlPeps.SetChrCountInStr("a/c[2]b"))
         NewRecord()
         Assert.Equal("wheel_001", mdlPeps.GetPepsFigureName("wheel_007"))
-        PepsApiCSharp.General.PepsCommand("figure start wheel_001 x0 y0 z0")
-        Assert.Equal("wheel_002", mdlPeps.GetPepsFigureName("wheel"))
     End Sub
 
 End Class

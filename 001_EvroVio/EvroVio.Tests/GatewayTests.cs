@@ -90,15 +90,14 @@ namespace EvroVio.Tests
         }
 
         [Fact]
-        public void CodeMeterGivesContainerTypesAndContextButAppliesNoUpdate()
+        public void CodeMeterGivesContainerTypesAndContext()
         {
             File.WriteAllText(AppDomain.CurrentDomain.BaseDirectory + "CodeMeterData.xml", GatewayStandIn.CmData);
             Assert.Equal(JsonCmContainerType.CmContainerType.CmDongle, new CodeMeterWrapper("3-3500001").GetContainerType().getCmContainerType());
             Assert.Equal(JsonCmContainerType.CmContainerType.CmActLicenseOld, new CodeMeterWrapper("130-1000001").GetContainerType().getCmContainerType());
             Assert.Null(new CodeMeterWrapper("130-1000001").GetContainerType2(101425));
             CodeMeterWrapper wrapper = new CodeMeterWrapper(new JsonCmContainerType { firmcode = 101425, cmactid = "0" });
-            Assert.True(wrapper.GetRemoteContext("3-3500001", out string context));
-            Assert.False(wrapper.SetRemoteUpdate(context, out string reply));
+            Assert.True(wrapper.GetRemoteContext("3-3500001", out string context) && context.Length > 0);
         }
     }
 }

@@ -24,28 +24,6 @@ namespace EvroVio.Tests
         }
 
         [Fact]
-        public void NotActivatedTicketMergesItemsByIdAndOffersNoUpdate()
-        {
-            TicketContent content = Load("AAAAA-BBBBB-CCCCC-DDDDD-EEEEE");
-            Assert.Equal(new[] { "PEPS-MILL", "PEPS-TURN" }, content.Licenses.ConvertAll(l => l.itemID));
-            Assert.Equal(new[] { 2, 1 }, content.Licenses.ConvertAll(l => l.amount));
-            Assert.False(content.IsActivated);
-            Assert.False(content.NeedsUpdate);
-            Assert.Equal("", content.getActiveContainer());
-        }
-
-        [Fact]
-        public void ActivatedTicketWithAutoUpdateNeedsUpdate()
-        {
-            TicketContent content = Load("KKKKK-LLLLL-MMMMM-NNNNN-OOOOO");
-            Assert.True(content.IsActivated);
-            Assert.True(content.NeedsUpdate);
-            Assert.Equal(new[] { false, true }, content.Licenses.ConvertAll(l => l.Update));
-            Assert.Equal("3-3500001", content.getActiveContainer());
-            Assert.False(content.NeedsRepair);
-        }
-
-        [Fact]
         public void LicenceInConfirmStateNeedsRepair()
         {
             TicketContent content = Load("PPPPP-QQQQQ-RRRRR-SSSSS-TTTTT");

@@ -1,5 +1,3 @@
-using System.IO;
-using System.Xml.Serialization;
 using EvroVio.Data;
 using Xunit;
 
@@ -22,17 +20,25 @@ namespace EvroVio.Tests
         }
 
         [Fact]
-        public void UserDataXmlKeepsTicketsAndIndices()
+        public void UserDataWrittenByTheProgramIsReadAtTheNextStart()
         {
-            UsrData data = new UsrData { LastUsed = 1, LastUpdated = 1 };
-            data.ActivatedTickets.AddRange(new[] { "AAAAA-BBBBB-CCCCC-DDDDD-EEEEE", "KKKKK-LLLLL-MMMMM-NNNNN-OOOOO" });
-            XmlSerializer serializer = new XmlSerializer(typeof(UsrData));
-            StringWriter xml = new StringWriter();
-            serializer.Serialize(xml, data);
-            Assert.Contains("<string>KKKKK-LLLLL-MMMMM-NNNNN-OOOOO</string>", xml.ToString());
-            UsrData read = (UsrData)serializer.Deserialize(new StringReader(xml.ToString()));
-            Assert.Equal(data.ActivatedTickets, read.ActivatedTickets);
-            Assert.Equal(1, read.LastUpdated);
+            Configuration config = new Configuration();
+            UsrData before = config.UsrData;
+            try
+            {
+                config.UsrData = new UsrData { LastUsed = 1, LastUpdated = 1 };
+                config.UsrData.ActivatedTickets.AddRange(new[] { "AAAAA-BBBBB-CCCCC-DDDDD-EEEEE", "KKKKK-LLLLL-MMMMM-NNNNN-OOOOO" });
+                config.writeUsrXML();
+                UsrData read = new Configuration().UsrData;
+                Assert.Equal(config.UsrData.ActivatedTickets, read.ActivatedTickets);
+                Assert.Equal(1, read.LastUsed);
+                Assert.Equal(1, read.LastUpdated);
+            }
+            finally
+            {
+                config.UsrData = before;
+                config.writeUsrXML();
+            }
         }
     }
 }

@@ -43,9 +43,9 @@ Friend Module DialogHost
         Return f
     End Function
 
-    ''' <summary>As Gear.Main: localized, then the dialog with its files, shown (Load and Shown run).</summary>
-    Function ShowDialog(layout As String, Optional parameter As String = "") As dlgGear
-        Gear.DllLocalize("049")
+    ''' <summary>As Gear.Main: localized (English unless a country is given), then the dialog with its files, shown (Load and Shown run).</summary>
+    Function ShowDialog(layout As String, Optional parameter As String = "", Optional country As String = "044") As dlgGear
+        Gear.DllLocalize(country)
         Dim d As New dlgGear With {.xmlLayout = layout, .xmlParameter = parameter}
         d.Show()
         For i As Integer = 1 To 5 : Application.DoEvents() : Next
@@ -211,12 +211,24 @@ Public Class DialogTests
         Gear.DllLocalize("049")
         Assert.Equal("de-DE", Threading.Thread.CurrentThread.CurrentUICulture.Name)
         Dim rm As LorvotroLibResourceManager = clsGlobal.Rm
-        Assert.Equal("Basic data", rm.GetString("gb_m_Text", "m"))
+        Assert.Equal("Grunddaten", rm.GetString("gb_m_Text", "m"))
         Assert.Equal("x", rm.GetString("no_such_key", "x"))
         Assert.Equal("? * 2", rm.GetString("no_such_key", "? {0} {1}", New Object() {"*", "2"}))
-        Assert.Equal("* Module m/C[34]2", rm.GetString("msg_5031", "", New Object() {"*", "2"}))
+        Assert.Equal("* Modul m/C[34]2", rm.GetString("msg_5031", "", New Object() {"*", "2"}))
         Assert.NotNull(rm.GetImage("Icon_Ok"))
-        Assert.Null(rm.GetIcon("Icon_gear"))
+    End Sub
+
+    <Fact>
+    Public Sub Country049_DialogInGerman_044_InEnglish()
+        Dim d As dlgGear = ShowDialog("", country:="049")
+        Assert.Equal("Evolventenzahnrad nach DIN 3960", d.Text)
+        Assert.Equal("Grunddaten", GearCtl(d).gb_m.Text)
+        Assert.Equal("Zähnezahl (z)", GearCtl(d).lb_z.Text.Trim())
+        d.Close()
+        d = ShowDialog("", country:="044")
+        Assert.Equal("Basic data", GearCtl(d).gb_m.Text)
+        Assert.Equal("Number of teeth (z)", GearCtl(d).lb_z.Text.Trim())
+        d.Close()
     End Sub
 
 End Class

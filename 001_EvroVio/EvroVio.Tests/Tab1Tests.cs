@@ -1,5 +1,8 @@
 using System.Drawing;
+using System.Globalization;
 using System.Linq;
+using System.Runtime.InteropServices;
+using System.Threading;
 using System.Windows.Forms;
 using EvroVio.common;
 using EvroVio.Properties;
@@ -11,6 +14,29 @@ namespace EvroVio.Tests
     public class Tab1Tests
     {
         static string[] Row(ListViewItem item) => item.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(s => s.Text).ToArray();
+
+        // Mono's Environment.GetCommandLineArgs reads the runtime's main arguments, set here.
+        [DllImport("__Internal")]
+        static extern int mono_runtime_set_main_args(int argc, string[] argv);
+
+        [Fact]
+        public void TheSwitchC049ShowsTheWindowInGerman()
+        {
+            string[] args = System.Environment.GetCommandLineArgs();
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture, uiCulture = Thread.CurrentThread.CurrentUICulture;
+            mono_runtime_set_main_args(args.Length + 1, args.Concat(new[] { "-c049" }).ToArray());
+            try
+            {
+                using (var window = new EvroVioWindow())
+                    Assert.Equal("Einstellungen", window.Get<TabPage>("tab_Config").Text);
+            }
+            finally
+            {
+                mono_runtime_set_main_args(args.Length, args);
+                Thread.CurrentThread.CurrentCulture = culture;
+                Thread.CurrentThread.CurrentUICulture = uiCulture;
+            }
+        }
 
         [Fact]
         public void ListsTheContainersOfAllServersWithAValidMaskAndFirmCode()

@@ -18,7 +18,7 @@ namespace MillingParamsDotNet.Example
                 Console.WriteLine("1. ExpertParameter(" + type + "):");
                 foreach (string key in Keys)
                 {
-                    Console.WriteLine("     " + key + " = " + (parameter.ExistsKey(key) ? parameter.GetDouble(key).ToString() : "(no key)"));
+                    Console.WriteLine("     " + key + " = " + (parameter.GetDouble(key)?.ToString() ?? "(no key)"));
                 }
             }
 

@@ -60,6 +60,7 @@ namespace MillingParamsDotNet.Tests
                 g.CurMachType = MachType.TURNMILL;
                 Assert.Equal(MachType.TURNMILL, g.CurMachType);
                 Assert.Equal("2 -12.5 2.5 0.2 1 4.5 80 4.5 1 1.5 0", InCulture("de-DE", g.ToString));
+                g.Dispose();
             }
         }
 
@@ -71,6 +72,7 @@ namespace MillingParamsDotNet.Tests
                 Assert.Equal("2D high-speed roughing", d.Description);
                 Assert.Equal(new[] { 7, 110, 1 }, new[] { d.Number, d.VdmName, d.Mode });
                 Assert.Equal(OperationType.OT2DHIGHSPEEDROUGH, d.Type);
+                d.Dispose();
             }
         }
 

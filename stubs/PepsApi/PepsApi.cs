@@ -86,6 +86,8 @@ namespace PepsApi
             return Memory.New<ExpertParameterSection>(new Dictionary<string, string>(EngineData.Block("section " + type)));
         }
 
+        public static void DFExpertParameterSection(ExpertParameterSection* s) { Memory.Destroy(s); }
+
         private static Dictionary<string, string> Keys(ExpertParameterSection* s) { return Memory.State<Dictionary<string, string>>(s); }
 
         public static bool ExistsKey(ExpertParameterSection* s, string key) { return Keys(s).ContainsKey(key); }

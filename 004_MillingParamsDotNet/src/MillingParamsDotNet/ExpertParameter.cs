@@ -21,8 +21,16 @@ namespace MillingParamsDotNet
             }
         }
 
-        private void Dispose_()
+        unsafe private void Dispose_()
         {
+            PepsApi.ExpertParameterSection* lDict = dict;
+            if (lDict != null)
+            {
+                PepsApi.ExpertParameterSectionMethods.DFExpertParameterSection(lDict);
+                PepsObject.op_Delete(lDict);
+                dict = null;
+            }
+            GC.KeepAlive(this);
         }
 
         public virtual void SaveChanges()

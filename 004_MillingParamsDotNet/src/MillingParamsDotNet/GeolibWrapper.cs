@@ -26,7 +26,7 @@ namespace MillingParamsDotNet
         unsafe private void Dispose_()
         {
             // The pointer is copied to a local and checked against null before it is destroyed.
-            // The field is not cleared, so a second Dispose would pass the same pointer to the
+            // The field is cleared, so a second Dispose does not pass the same pointer to the
             // engine again.
             PepsApi.GeolibWrapper* lGeolib = geolib;
             if (lGeolib != null)
@@ -35,6 +35,7 @@ namespace MillingParamsDotNet
                 // would leave the teardown working on released memory.
                 PepsApi.GeolibWrapperMethods.DFGeolibWrapper(lGeolib);
                 PepsObject.op_Delete(lGeolib);
+                geolib = null;
             }
             GC.KeepAlive(this);
         }

@@ -75,13 +75,14 @@ namespace MillingParamsDotNet
 
         unsafe private void Dispose_()
         {
-            // The pointer is checked against null but not reset afterwards, so calling Dispose
-            // twice reaches the engine with the same pointer.
+            // The pointer is checked against null and reset afterwards, so calling Dispose
+            // twice does not reach the engine with the same pointer.
             PepsApi.MillDrillOperationDecl* lDecl = decl;
             if (lDecl != null)
             {
                 PepsApi.MillDrillOperationDeclMethods.DFMillDrillOperationDecl(lDecl);
                 PepsObject.op_Delete(lDecl);
+                decl = null;
             }
             GC.KeepAlive(this);
         }

@@ -296,9 +296,9 @@ namespace Lanvono.Dialogs.Milling.ViewModels
                 InOutEntry.EntryType = InOutEntry.EntryRadius == "0" ? 0 : 1;
                 InOutEntry.TangentialCornersEntry.Checked = inout.SetParameter("o_special_corner", InOutEntry.TangentialCornersEntry.Checked);
 
-                // This uses the exit-equals-entry state from before the XML is read, because the
-                // flag itself is loaded only afterwards.
-                if ( InOutExit.ExitEqualEntry.Checked )
+                // The exit-equals-entry state is taken from the XML here, because the flag itself
+                // is loaded only afterwards.
+                if ( inout.SetParameter("o_exit equal_entry", InOutExit.ExitEqualEntry.Checked) )
                 {
                     InOutExit.ExitRadius = InOutEntry.EntryRadius;
                     InOutExit.ExitType = InOutEntry.EntryType;

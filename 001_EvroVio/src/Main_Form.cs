@@ -207,7 +207,8 @@ namespace EvroVio
 
         /// <summary>
         /// Only IPv4 addresses are used. The tooltip gets a heading plus one address per line. The
-        /// status text shows the first address, followed by ", ..." when there are more.
+        /// status text shows the first address, followed by ", ..." when there are more, and
+        /// nothing without one.
         /// </summary>
         private string GetIPAddress(out string IP_adrAll)
         {
@@ -228,7 +229,7 @@ namespace EvroVio
                     IP_adrAll += "\n"+ Convert.ToString(ip);
                 }
             }
-            IPs += localIP[0];
+            IPs += localIP.FirstOrDefault();
             if (localIP.Count > 1)
             {
                 IPs += ", ...";
@@ -2360,7 +2361,7 @@ namespace EvroVio
             }
             try
             {
-                Process process = new Process
+                using Process process = new Process
                 {
                     StartInfo =
                     {

@@ -432,11 +432,12 @@ namespace EvroVio.Data
                         // entry.
                         cmLicense.inUse = 0;
 
-                        // Only the date is kept. The checked casts throw on overflow. DateTime
-                        // throws on a year outside 1 to 9999, a month outside 1 to 12 or an
-                        // invalid day, and either failure ends this box's scan.
-                        cmLicense.expTime = new DateTime(checked((int)expTime.Year), checked((int)expTime.Month), checked((int)expTime.Day));
-                        cmLicense.maintenanceTime = new DateTime(checked((int)maintenanceTime.Year), checked((int)maintenanceTime.Month), checked((int)maintenanceTime.Day));
+                        // Only the date is kept. A time with zero fields (no date set) becomes
+                        // 2000-01-01, which LicenseTab1 shows as no date. The checked casts throw
+                        // on overflow. DateTime throws on a year outside 1 to 9999, a month
+                        // outside 1 to 12 or an invalid day, and either failure ends this box's scan.
+                        cmLicense.expTime = expTime.Year == 0 ? new DateTime(2000, 1, 1) : new DateTime(checked((int)expTime.Year), checked((int)expTime.Month), checked((int)expTime.Day));
+                        cmLicense.maintenanceTime = maintenanceTime.Year == 0 ? new DateTime(2000, 1, 1) : new DateTime(checked((int)maintenanceTime.Year), checked((int)maintenanceTime.Month), checked((int)maintenanceTime.Day));
 
                         cmLicenses.Add(cmLicense);
                     }

@@ -53,7 +53,9 @@ namespace EvroVio.Data
             TEXTdoesNotExpire = "-";
 
             // read App.config parameters:
-            _pathUsrData = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), ConfigurationManager.AppSettings["pathUsrData"]);
+            _pathUsrData = ConfigurationManager.AppSettings["pathUsrData"];
+            if (!string.IsNullOrEmpty(_pathUsrData))
+                _pathUsrData = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), _pathUsrData);
             _pathUsrData = validateFolder(_pathUsrData, _defaultPathUsrData);
             _nameUsrData = ConfigurationManager.AppSettings["nameUsrData"];
             // With a missing nameUsrData the file name becomes ".xml".
@@ -143,8 +145,7 @@ namespace EvroVio.Data
         }
 
         /// <summary>
-        /// If deserialization fails, the error is only logged and the defaults stay in use; the
-        /// success message is logged in either case.
+        /// If deserialization fails, the error is logged and the defaults stay in use.
         /// </summary>
         private void readUsrXML()
         {
@@ -159,13 +160,14 @@ namespace EvroVio.Data
 
             try
             {
-                StreamReader reader = new StreamReader(_fullPathUsrData);
+                using StreamReader reader = new StreamReader(_fullPathUsrData);
                 _usrData = (UsrData)usrSerializer.Deserialize(reader);
                 reader.Close();
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-                _logger.Debug("Couldn't read " + _nameUsrData + ".xml .");
+                _logger.Error("Couldn't read " + _nameUsrData + ".xml, using defaults: " + ex.Message);
+                return;
             }
 
             _logger.Debug("User data from xml read successfully. \n" + _usrData.ToString());

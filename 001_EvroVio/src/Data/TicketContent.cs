@@ -251,7 +251,7 @@ namespace EvroVio.Data
                 "Lizenzen: {1}\n" +
                 "Status:   {2}\n" +
                 "--------------------------------------\n" +
-                tmpString, TicketID, Licenses.Count, LCticketStatus);
+                "{3}", TicketID, Licenses.Count, LCticketStatus, tmpString);
         }
     }
 }

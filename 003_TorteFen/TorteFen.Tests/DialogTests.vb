@@ -86,6 +86,14 @@ Friend Module DialogHost
         Return Ctl(Of StatusStrip)(d, "StatusStrip1").Items(0)
     End Function
 
+    ''' <summary>What the control shows, as PNG bytes.</summary>
+    Function Shot(c As Control) As Byte()
+        Using b As New Bitmap(c.Width, c.Height)
+            c.DrawToBitmap(b, New Rectangle(0, 0, c.Width, c.Height))
+            Return CType(New ImageConverter().ConvertTo(b, GetType(Byte())), Byte())
+        End Using
+    End Function
+
 End Module
 
 ''' <summary>Issue "TorteFen dialog": the jobs run through dlgGear and uctrlGear as Gear.Main joins them.</summary>
@@ -156,6 +164,11 @@ Public Class DialogTests
         Dim view As uctrlImageView = Ctl(Of uctrlImageView)(d, "UctrlImageView1")
         Assert.True(view.Image.Width > 24)
         Assert.Equal("", Status(d).Text)
+        ' The panel shrunk to nothing, as when the form is minimized, and docked back to its size.
+        Dim panel As Control = Ctl(Of Control)(view, "Panel1")
+        Dim shown As Byte() = Shot(panel)
+        panel.Size = Size.Empty
+        Assert.Equal(shown, Shot(panel))
 
         Enter(u, "tb_z", "2")
         Click(u.ts_g, "draw")

@@ -207,14 +207,19 @@ Public Class GearCalcTests
             Near(Num(g, k), Num(h, k), 0.000000001)
         Next
 
-        ' Geometry file: entities written and read back.
+        ' Geometry file: entities written and read back, saved under a comma-decimal culture.
         Dim o As New gears_obj, o2 As New gears_obj
+        Put(g, "xcentre", 1.5)
         g.GearGeoCal(o, 0) : g.GearDrawEntities(o)
         Dim gf = Path.Combine(dir, "geometry.xml")
-        g.XmlGeometrySave(o, gf) : g.XmlGeometryLoad(o2, gf)
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
+        g.XmlGeometrySave(o, gf)
+        Threading.Thread.CurrentThread.CurrentCulture = culture
+        g.XmlGeometryLoad(o2, gf)
         Assert.Equal(o.DrawEntities.Count, o2.DrawEntities.Count)
         Assert.Equal(o.DrawEntitiesTMRoller.Count, o2.DrawEntitiesTMRoller.Count)
-        Near(o.P.d_z, o2.P.d_z)
+        Near(o.P.d_z, o2.P.d_z) : Near(1.5, o2.P.d_XCentre)
 
         ' Text format, internal gear: s 3.5 and a tip rounding dar 0.5 as given.
         Dim t = Path.Combine(dir, "gear.txt")
@@ -237,6 +242,13 @@ Public Class GearCalcTests
         Near(0.246179, Num(tg, "x"), 0.000001)
     End Sub
 
+    ''' <summary>Runs the action and closes the message boxes it shows.</summary>
+    Private Shared Sub ClosingMessages(action As Action)
+        Dim t As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub() Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().Where(Function(m) m.Modal).ToList().ForEach(Sub(m) m.Close())
+        t.Start() : action() : t.Stop()
+    End Sub
+
     <Fact>
     Public Sub Settings_SaveAndLoadRoundTrip()
         Dim f = Path.Combine(Path.GetTempPath(), "TorteFenSettings-" & Guid.NewGuid().ToString("N") & ".xml")
@@ -244,14 +256,24 @@ Public Class GearCalcTests
         s("Name") = "gear" : s("Width") = 1.5 : s("Pos") = New Point(10, 20) : s("Size") = New Size(3, 4)
         s("List") = New List(Of Integer) From {1, 2}
         s("Map") = New Dictionary(Of String, Integer) From {{"a", 1}}
+        s("Bytes") = New Byte() {7, 8} : s("Ints") = New Integer() {5, 6}
         s.Save()
-        Dim t As New LorvotroLibSettings(f)
+        Dim t As LorvotroLibSettings = Nothing
+        ClosingMessages(Sub() t = New LorvotroLibSettings(f))
         Assert.Equal("gear", t("name"))
         Assert.Equal(1.5, t("Width"))
         Assert.Equal(New Point(10, 20), t("Pos"))
         Assert.Equal(New Size(3, 4), t("Size"))
         Assert.Equal({1, 2}, CType(t("List"), List(Of Integer)))
         Assert.Equal(1, CType(t("Map"), Dictionary(Of String, Integer))("a"))
+        Assert.Equal(New Byte() {7, 8}, CType(t("Bytes"), Byte()))
+        Assert.Equal({5, 6}, CType(t("Ints"), Integer()))
+
+        ' A value that fails to save (a list holding Nothing) leaves the file as the last save wrote it.
+        t("Bad") = New List(Of Object) From {Nothing}
+        ClosingMessages(Sub() t.Save())
+        ClosingMessages(Sub() t = New LorvotroLibSettings(f))
+        Assert.Equal(1.5, t("Width"))
         File.Delete(f)
     End Sub
 

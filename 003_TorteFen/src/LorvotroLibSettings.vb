@@ -80,16 +80,18 @@ Public Class LorvotroLibSettings
                         strMyTypeParent = strMyType
                     End If
                     Try
-                        ' An unresolved type name leaves objType Nothing, so CreateInstance throws
+                        ' An unresolved type name leaves objType Nothing, so the lines below throw
                         ' and the item ends in the per-item message.
                         Dim objType As Type = Type.GetType(strType)
                         Dim objValue As Object = Nothing
-                        ' String has no parameterless constructor and Font is left as Nothing;
-                        ' every other type needs one, which gives a Collection or Dictionary
-                        ' parent an empty instance to fill.
+                        ' String has no parameterless constructor, Font is left as Nothing and an
+                        ' array starts empty; every other type needs one, which gives a Collection
+                        ' or Dictionary parent an empty instance to fill.
                         If objType Is GetType(String) Then
                             objValue = ""
                         ElseIf objType Is GetType(Font) Then
+                        ElseIf objType.IsArray Then
+                            objValue = Array.CreateInstance(objType.GetElementType(), 0)
                         Else
                             objValue = Activator.CreateInstance(objType)
                         End If
@@ -122,6 +124,10 @@ Public Class LorvotroLibSettings
                                 _objSl(strParent).Add(objValue)
                             ElseIf strMyTypeParent = "Dictionary" Then
                                 _objSl(strParent).Add(strKey, objValue)
+                            ElseIf strMyTypeParent = "Array" OrElse strMyTypeParent = "Byte" Then
+                                ' An array cannot grow, so each element read gives a copy one longer.
+                                Dim objList As New ArrayList(CType(_objSl(strParent), ICollection)) : objList.Add(objValue)
+                                _objSl(strParent) = objList.ToArray(_objSl(strParent).GetType().GetElementType())
                             End If
                         End If
                     Catch ex As Exception
@@ -135,7 +141,8 @@ Public Class LorvotroLibSettings
     End Sub
     ''' <summary>
     ''' Rewrites the whole file from memory; entries holding Nothing are not written, so they are
-    ''' gone after the next Load.
+    ''' gone after the next Load. The file is written only once the whole document is built, so a
+    ''' value that fails leaves the file as it was.
     ''' </summary>
     Public Sub Save()
         Try
@@ -143,7 +150,8 @@ Public Class LorvotroLibSettings
             objSetting.Indent = True
             Dim objType As Type = Nothing
             Dim strString As String = ""
-            Using writer As XmlWriter = XmlWriter.Create(_strPath, objSetting)
+            Dim objStream As New MemoryStream()
+            Using writer As XmlWriter = XmlWriter.Create(objStream, objSetting)
                 writer.WriteStartDocument()
                 writer.WriteStartElement("Settings")
                 For Each e In _objSl
@@ -156,7 +164,7 @@ Public Class LorvotroLibSettings
                         ' Enumerables that are not collections are written with neither a value
                         ' nor children, and Load recreates them empty.
                         If strMyTypeInfo = "Enumerable" Then
-                        ElseIf strMyTypeInfo = "Collection" Then
+                        ElseIf strMyTypeInfo = "Collection" OrElse strMyTypeInfo = "Array" OrElse strMyTypeInfo = "Byte" Then
                             Dim objValue As Object
                             For Each objValue In CType(e.Value, ICollection)
                                 writer.WriteStartElement("Item")
@@ -209,6 +217,7 @@ Public Class LorvotroLibSettings
                 writer.WriteEndElement()
                 writer.WriteEndDocument()
             End Using
+            File.WriteAllBytes(_strPath, objStream.ToArray())
         Catch ex As System.Exception
             MsgBox(ex.ToString(), MsgBoxStyle.Critical)
         End Try

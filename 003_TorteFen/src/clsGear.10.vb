@@ -459,9 +459,9 @@ Partial Friend Class clsGear
             .WriteAttributeString(("evgeo"), IntToStdStr(o_Gear.P.i_EvGeo))                    ' Evolute Option                            r
             .WriteAttributeString(("evtol"), DblToStdStr(o_Gear.P.d_EvTol))                    ' Toleranz beim Evolutenzeichnen            r
             .WriteAttributeString(("figurename"), o_Gear.P.s_FigureName)
-            .WriteAttributeString(("xcentre"), o_Gear.P.d_XCentre)
-            .WriteAttributeString(("ycentre"), o_Gear.P.d_YCentre)
-            .WriteAttributeString(("angle"), o_Gear.P.d_Angle)
+            .WriteAttributeString(("xcentre"), DblToStdStr(o_Gear.P.d_XCentre))
+            .WriteAttributeString(("ycentre"), DblToStdStr(o_Gear.P.d_YCentre))
+            .WriteAttributeString(("angle"), DblToStdStr(o_Gear.P.d_Angle))
             .WriteEndElement()
 
             .WriteEndElement()  ' parameter

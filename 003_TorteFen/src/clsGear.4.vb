@@ -16,8 +16,8 @@ Partial Friend Class clsGear
 
 #Region "XML read"
     Public Function XmlParameterLoad(ByRef s_File As String) As Boolean
-        ' EndsWith is case-sensitive, so a ".XML" file is parsed as sectioned text.
-        If s_File.EndsWith(".xml") Then
+        ' The extension is compared ignoring case, so a ".XML" file is read as XML too.
+        If s_File.EndsWith(".xml", StringComparison.OrdinalIgnoreCase) Then
             Dim xmlreader1 As XmlReader
             ' With no resolver, external entities and DTDs are not fetched.
             xmlreader1 = New XmlTextReader(s_File) With {.XmlResolver = Nothing}
@@ -65,15 +65,14 @@ Partial Friend Class clsGear
                             dic.Add(section, New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase))
                         End If
                     Else
-                        If line.IndexOf("=") > -1 Then
+                        ' A key line before any section header is skipped.
+                        If line.IndexOf("=") > -1 And dic.ContainsKey(section) Then
                             Dim vals As String()
                             ' Split into at most two parts, so values may themselves contain "=".
                             vals = line.Split(ch, 2)
                             str1 = vals(0).Trim
                             str2 = vals(1).Trim
-                            ' A key line before any section header looks up section "", which is
-                            ' not in dic, and throws KeyNotFoundException. For duplicate keys the
-                            ' last one wins.
+                            ' For duplicate keys the last one wins.
                             If dic.Item(section).ContainsKey(str1) Then
                                 dic.Item(section)(str1) = str2
                             Else

@@ -451,7 +451,7 @@ Partial Friend Class clsGear
 				f_rdOld = ld_f
 				
 				pd_rd = pd_rd + ld_rdStep
-				If pd_rd < pd_LrdMin Then
+				If pd_rd > pd_LrdMax Then
 					If Sig Then
 						pd_rd = pd_LrdMax
 						Cal_rd_Limits = True

@@ -483,7 +483,7 @@ Partial Class clsGear
             pd_f_a = 1
             Do While Math.Abs(pd_f_a) > pd_delta_alpha_min
                 pd_f_a = Math.Tan(pd_alpha_f_a) * (pd_db / 2 * (Math.Cos(pd_alpha_f_a) + pd_alpha_f_a * Math.Sin(pd_alpha_f_a)) - pd_xm) - (pd_db / 2 * (Math.Sin(pd_alpha_f_a) - pd_alpha_f_a * Math.Cos(pd_alpha_f_a)) - pd_ym)
-                pd_f_a_dash = 1 / Math.Pow(Math.Cos(pd_alpha_f_a), 2) * (pd_db / 2 * (Math.Cos(pd_alpha_f_a) + pd_alpha_f_a * Math.Sin(pd_alpha_f_a)) - pd_xm) * Math.Tan(pd_alpha_f_a) * (pd_db / 2 * (pd_alpha_f_a * Math.Cos(pd_alpha_f_a))) + pd_db / 2 * (pd_alpha_f_a * Math.Sin(pd_alpha_f_a))
+                pd_f_a_dash = 1 / Math.Pow(Math.Cos(pd_alpha_f_a), 2) * (pd_db / 2 * (Math.Cos(pd_alpha_f_a) + pd_alpha_f_a * Math.Sin(pd_alpha_f_a)) - pd_xm) + Math.Tan(pd_alpha_f_a) * (pd_db / 2 * (pd_alpha_f_a * Math.Cos(pd_alpha_f_a))) - pd_db / 2 * (pd_alpha_f_a * Math.Sin(pd_alpha_f_a))
                 pd_alpha_f_a = pd_alpha_f_a - pd_f_a / pd_f_a_dash
             Loop
         End If

@@ -82,7 +82,7 @@ Partial Friend Class clsGear
                     End If
                     GearBCCalPara()
 
-                    GearBCCal = False
+                    GearBCCal = True
                 End If
             End If
         End If

@@ -38,7 +38,9 @@ Public Class clsGlobal
     Public Shared Function ComDocsDir() As String
         ' Returns Nothing when the value is absent. If the registry key itself is missing,
         ' GetValue is called on Nothing and throws.
-        Return CType(Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders").GetValue("Common Documents"), String)
+        Using key As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders")
+            Return CType(key.GetValue("Common Documents"), String)
+        End Using
     End Function
 
     ''' <summary>

@@ -626,6 +626,7 @@ Friend Class dlgGear
                 GearDraw(objGr, PenRed, o_Gear.DrawEntitiesTMAcrossTeeth)
                 Dim PenGreen As New Pen(Color.Green, 0.001)
                 GearDraw(objGr, PenGreen, o_Gear.DrawEntitiesTMRoller)
+                objGr.Dispose() : PenBlack.Dispose() : PenYellow.Dispose() : PenRed.Dispose() : PenGreen.Dispose()
 
                 Me.UctrlImageView1.Image = bmp
 

@@ -726,8 +726,8 @@ Module mdlPeps
 
         oDataTable.AcceptChanges()                                                          ' Add-Methode führt zur Änderung
 
-        General.PepsCommand("tex h " + CStr(o_Gear.P.d_db * 0.02))
-        General.PepsCommand("tex l " + CStr(o_Gear.P.d_db * 0.02))
+        General.PepsCommand("tex h " + RealToString(o_Gear.P.d_db * 0.02))
+        General.PepsCommand("tex l " + RealToString(o_Gear.P.d_db * 0.02))
 
         Dim d_Xc, d_Yc, d_line As Double
         ' Text size and placement scale with d_db. With d_db = 50, the height is 1, the table
@@ -759,7 +759,7 @@ Module mdlPeps
                 S_Text = SetChrCountInStr(S_Text)
                 ' The text is wrapped in single quotes, so resource texts must not contain one.
                 General.PepsCommand("wri $1 '" + S_Text + "'")
-                General.PepsCommand("tex x" + CStr(d_Xc) + " y" + CStr(d_Yc) + " $1")
+                General.PepsCommand("tex x" + RealToString(d_Xc) + " y" + RealToString(d_Yc) + " $1")
             End If
             d_Yc = d_Yc - d_line
         Next

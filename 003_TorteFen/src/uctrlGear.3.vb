@@ -209,9 +209,9 @@ Partial Class uctrlGear
                 Dim TB As Windows.Forms.TextBox = DirectCast(sender, System.Windows.Forms.TextBox)
                 ' The figure name is free text and is not filtered.
                 If TB.Name = "tb_figurename" Then Exit Sub
-                ' Builds the text as it would read with the typed character inserted at the caret,
-                ' and validates that candidate instead of the current text.
-                Dim temp As String = TB.Text.Insert(TB.SelectionStart, e.KeyChar.ToString())
+                ' Builds the text as it would read with the typed character replacing the selection
+                ' at the caret, and validates that candidate instead of the current text.
+                Dim temp As String = TB.Text.Remove(TB.SelectionStart, TB.SelectionLength).Insert(TB.SelectionStart, e.KeyChar.ToString())
                 Dim temp_value As Double = 0
                 ' The clone gives a writable copy of the culture's number format. Forcing "." as
                 ' the separator makes "1,5" rejected and "1.5" accepted under every UI culture.

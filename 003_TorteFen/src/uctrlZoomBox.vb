@@ -59,7 +59,7 @@ Friend Class uctrlImageView
                 tifWidth = Math.Max(tifWidth, ImageBitmap.Width)
             Next i
 
-            Dim combinedBitmap As New System.Drawing.Bitmap(tifWidth, tifHeight)
+            Dim combinedBitmap As New System.Drawing.Bitmap(tifWidth, tifHeight + allFrames - 1)
 
             ' -- criação dos bitmaps
             ' 새로생성한 Bitmap 에 Drawing 
@@ -287,9 +287,9 @@ Friend Class uctrlImageView
                     End If
                     _Rect.Width = e.X - _Pnt1.X - _Rect.X
                     _Rect.Height = e.Y - _Pnt1.Y - _Rect.Y
-                    ' A click without a drag leaves zero width or height and exits before any
-                    ' zoom.
-                    If _Rect.Width = 0 Or _Rect.Height = 0 Then Exit Sub
+                    ' A click without a drag leaves zero width or height; the selection is then
+                    ' cleared without any zoom.
+                    If _Rect.Width = 0 Or _Rect.Height = 0 Then _Rect = RectangleF.Empty
                     If (_Rect.X = 0 And _Rect.Y = 0 And _Rect.Width = 0 And _Rect.Height = 0) = False Then
                         Dim tmpRect As RectangleF = New RectangleF(0, 0, 0, 0)
                         If _Rect.Width >= 0 Then
@@ -365,9 +365,8 @@ Friend Class uctrlImageView
         Try
             If _Img Is Nothing Then Exit Sub
             Dim tmp As Single = _Scale
-            ' A delta of 120 or more zooms out by 5%; any smaller delta, negative or positive,
-            ' zooms in by 5%.
-            If e.Delta >= 120 Then
+            ' A positive delta zooms out by 5%; any other delta zooms in by 5%.
+            If e.Delta > 0 Then
                 _Scale -= _Scale / 100 * 5
             Else
                 _Scale += _Scale / 100 * 5
@@ -431,6 +430,7 @@ Friend Class uctrlImageView
                     DrawRect.Height = -1 * _Rect.Height / _Scale
                 End If
                 g.DrawRectangle(myPen, DrawRect)
+                myPen.Dispose()
             End If
         Catch ex As Exception
 
@@ -441,6 +441,8 @@ Friend Class uctrlImageView
     Private Sub Panel1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel1.Resize
         Try
             If _Img Is Nothing Then Exit Sub
+            ' A panel of no size (the form minimized) keeps the last view, so restoring scales from it.
+            If Panel1.Width = 0 Or Panel1.Height = 0 Then Exit Sub
             _Siz2.Width = Panel1.Width / _Siz1.Width
             _Siz2.Height = Panel1.Height / _Siz1.Height
             Dim tmp As Single = _Scale

@@ -86,6 +86,17 @@ Friend Module DialogHost
         Return Ctl(Of StatusStrip)(d, "StatusStrip1").Items(0)
     End Function
 
+    ''' <summary>Runs the action under a comma-decimal culture (de-DE), then puts the old one back.</summary>
+    Sub InGerman(action As Action)
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            action()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
     ''' <summary>What the control shows, as PNG bytes.</summary>
     Function Shot(c As Control) As Byte()
         Using b As New Bitmap(c.Width, c.Height)

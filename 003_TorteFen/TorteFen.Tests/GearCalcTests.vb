@@ -212,10 +212,7 @@ Public Class GearCalcTests
         Put(g, "xcentre", 1.5)
         g.GearGeoCal(o, 0) : g.GearDrawEntities(o)
         Dim gf = Path.Combine(dir, "geometry.xml")
-        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
-        g.XmlGeometrySave(o, gf)
-        Threading.Thread.CurrentThread.CurrentCulture = culture
+        InGerman(Sub() g.XmlGeometrySave(o, gf))
         g.XmlGeometryLoad(o2, gf)
         Assert.Equal(o.DrawEntities.Count, o2.DrawEntities.Count)
         Assert.Equal(o.DrawEntitiesTMRoller.Count, o2.DrawEntitiesTMRoller.Count)

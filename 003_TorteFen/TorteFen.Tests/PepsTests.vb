@@ -65,10 +65,7 @@ Public Class PepsTests
         Dim u As uctrlGear = GearCtl(d)
         EnterGear(u, "2", "20")
         ' Under a comma-decimal culture the commands still carry decimal points.
-        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Click(u.ts_g, "DrawGearParameter")
-        Threading.Thread.CurrentThread.CurrentCulture = culture
+        InGerman(Sub() Click(u.ts_g, "DrawGearParameter"))
         Dim lines As String() = Recorded(rec)
         Assert.Equal(New String() {"LAY CH GearInformation", "LAY COL r"}, lines.Take(2))
         Assert.StartsWith("tex h 0.75175409662872", lines(2))

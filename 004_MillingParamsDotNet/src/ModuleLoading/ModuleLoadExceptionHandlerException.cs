@@ -38,15 +38,14 @@ namespace ModuleLoading
         {
             // Null inner or nested exceptions and a null message become empty text rather than
             // "null".
-            string str = (this.InnerException == null) ? string.Empty : this.InnerException.ToString();
-            string str2 = (this.NestedException == null) ? string.Empty : this.NestedException.ToString();
-            // The format text repeats formatString; change both together.
-            return string.Format("\n{0}: {1}\n--- Start of primary exception ---\n{2}\n--- End of primary exception ---\n\n--- Start of nested exception ---\n{3}\n--- End of nested exception ---\n", new object[]
+            string innerText = (this.InnerException == null) ? string.Empty : this.InnerException.ToString();
+            string nestedText = (this.NestedException == null) ? string.Empty : this.NestedException.ToString();
+            return string.Format(formatString, new object[]
             {
                 base.GetType(),
                 (this.Message == null) ? string.Empty : this.Message,
-                str,
-                str2
+                innerText,
+                nestedText
             });
         }
         [SecurityCritical]

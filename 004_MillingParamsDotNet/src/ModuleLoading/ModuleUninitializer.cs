@@ -19,21 +19,21 @@ namespace ModuleLoading
         [SecuritySafeCritical]
         internal void AddHandler(EventHandler handler)
         {
-            bool flag = false;
-            // The constrained region and the flag overload of Monitor.Enter make sure the lock is
+            bool lockTaken = false;
+            // The constrained region and the lockTaken overload of Monitor.Enter make sure the lock is
             // released only if it was actually taken.
             RuntimeHelpers.PrepareConstrainedRegions();
             try
             {
                 RuntimeHelpers.PrepareConstrainedRegions();
-                Monitor.Enter(ModuleUninitializer.@lock, ref flag);
+                Monitor.Enter(ModuleUninitializer.@lock, ref lockTaken);
                 // The handler is prepared now, so running it at unload needs no JIT work.
                 RuntimeHelpers.PrepareDelegate(handler);
                 base.Push(handler);
             }
             finally
             {
-                if (flag)
+                if (lockTaken)
                 {
                     Monitor.Exit(ModuleUninitializer.@lock);
                 }
@@ -51,12 +51,12 @@ namespace ModuleLoading
         [PrePrepareMethod, SecurityCritical]
         private void SingletonDomainUnload(object source, EventArgs arguments)
         {
-            bool flag = false;
+            bool lockTaken = false;
             RuntimeHelpers.PrepareConstrainedRegions();
             try
             {
                 RuntimeHelpers.PrepareConstrainedRegions();
-                Monitor.Enter(ModuleUninitializer.@lock, ref flag);
+                Monitor.Enter(ModuleUninitializer.@lock, ref lockTaken);
                 // Handlers run while the lock is held. A handler that calls AddHandler on another
                 // thread waiting for this lock would deadlock.
                 foreach (EventHandler eventHandler in this)
@@ -66,7 +66,7 @@ namespace ModuleLoading
             }
             finally
             {
-                if (flag)
+                if (lockTaken)
                 {
                     Monitor.Exit(ModuleUninitializer.@lock);
                 }

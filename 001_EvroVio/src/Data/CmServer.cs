@@ -27,8 +27,8 @@ namespace EvroVio.Data
             {
                 // Blocking DNS lookup in the constructor. On failure the hostname falls back to
                 // the address text.
-                IPHostEntry lKlick = Dns.GetHostEntry(ipAddress);
-                _hostname = lKlick.HostName;
+                IPHostEntry hostEntry = Dns.GetHostEntry(ipAddress);
+                _hostname = hostEntry.HostName;
             }
             catch (Exception e)
             {

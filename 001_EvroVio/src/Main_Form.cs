@@ -1163,9 +1163,9 @@ namespace EvroVio
                 {
                     // The result decides between staying in silent handling and the fallback
                     // below.
-                    bool handlingSile = SilentModeUpdate(actualTicket.NeedsUpdate);
+                    bool handledSilently = SilentModeUpdate(actualTicket.NeedsUpdate);
 
-                    if (!handlingSile)
+                    if (!handledSilently)
                     {
                         // Fallback: the rotation done by SilentMode is undone and saved, silent
                         // mode is switched off, and the ticket is loaded again as in normal mode.
@@ -1188,9 +1188,9 @@ namespace EvroVio
                 }
                 _logger.Debug("");
             }
-            catch (Exception b)
+            catch (Exception ex)
             {
-                _logger.Debug("   Exception: " + b.Message);
+                _logger.Debug("   Exception: " + ex.Message);
 
                 SetTitle();
 
@@ -1732,9 +1732,9 @@ namespace EvroVio
             {
                 cmcType = chosenConType.getCmContainerType().ToString();
             }
-            catch (Exception uu)
+            catch (Exception ex)
             {
-                _logger.Debug("Exception: " + uu.Message);
+                _logger.Debug("Exception: " + ex.Message);
             }
 
 
@@ -1766,15 +1766,15 @@ namespace EvroVio
             {
                 _logger.Info("   No CmContainer of chosen type present!");
 
-                var chosenContype2 = chosenConType.getCmContainerType();
-                if (chosenContype2 == JsonCmContainerType.CmContainerType.None)
+                var chosenCmContainerType = chosenConType.getCmContainerType();
+                if (chosenCmContainerType == JsonCmContainerType.CmContainerType.None)
                 {
                     return;
                 }
 
                 //  for CmAct typed containers, we should be able to create a container on the fly in local registry
-                if (chosenContype2 == JsonCmContainerType.CmContainerType.CmActLicense ||
-                    chosenContype2 == JsonCmContainerType.CmContainerType.CmActLicenseOld)
+                if (chosenCmContainerType == JsonCmContainerType.CmContainerType.CmActLicense ||
+                    chosenCmContainerType == JsonCmContainerType.CmContainerType.CmActLicenseOld)
                 {
                     _logger.Debug("   Do you want to create a new CmActLicense Container?");
                     DialogResult choice = MessageBox.Show(_rm.GetString("Message_CreateNewContainer"), _rm.GetString("Message_CreateNewContainer_Head"), MessageBoxButtons.YesNo, MessageBoxIcon.Question);
@@ -1910,8 +1910,8 @@ namespace EvroVio
             // First Step
             actualStep = "(1) Getting Remote Context File";
             _logger.Info(" " + actualStep);
-            var result2 = containerWrapper.GetRemoteContext(serial, out string request2);
-            if (result2 == false)
+            var result = containerWrapper.GetRemoteContext(serial, out string request);
+            if (result == false)
             {
                 StepFailProcess(process_deactivation, actualStep, response);
                 return false;
@@ -1920,7 +1920,7 @@ namespace EvroVio
             // 2nd Step
             actualStep = "(2) Getting License from Server";
             _logger.Info(" " + actualStep);
-            response = gmngr.DoDeactivation(ticket, (uint)cmContainerType.firmcode, request2, licensesIds, cmContainerType.cmactid, serial, out JsonUpdate lu);
+            response = gmngr.DoDeactivation(ticket, (uint)cmContainerType.firmcode, request, licensesIds, cmContainerType.cmactid, serial, out JsonUpdate lu);
             if (response != JsonReturnType.Ok)
             {
                 StepFailProcess(process_deactivation, actualStep, response);
@@ -1931,8 +1931,8 @@ namespace EvroVio
             // 3rd Step
             actualStep = "(3) Setting Remote Update File";
             _logger.Info(" " + actualStep);
-            var result3 = containerWrapper.SetRemoteUpdate(lu.result.content, out string reply);
-            if (result3 == false)
+            result = containerWrapper.SetRemoteUpdate(lu.result.content, out string reply);
+            if (result == false)
             {
                 StepFailProcess(process_deactivation, actualStep, response);
                 return false;
@@ -1941,8 +1941,8 @@ namespace EvroVio
             // 4th Step
             actualStep = "(4) Getting Remote Context File for Receipt";
             _logger.Info(" " + actualStep);
-            result2 = containerWrapper.GetRemoteContext(reply, out request2);
-            if (result2 == false)
+            result = containerWrapper.GetRemoteContext(reply, out request);
+            if (result == false)
             {
                 StepFailProcess(process_deactivation, actualStep, response);
                 return false;
@@ -1951,7 +1951,7 @@ namespace EvroVio
             // 5th Step
             actualStep = "(5) Sending Receipt to Server";
             _logger.Info(" " + actualStep);
-            response = gmngr.ConfirmLicenseUpdate(request2, ticket, serial, out JsonConfirmation jc);
+            response = gmngr.ConfirmLicenseUpdate(request, ticket, serial, out JsonConfirmation jc);
             if (response != JsonReturnType.Ok)
             {
                 StepFailProcess(process_deactivation, actualStep, response);
@@ -2325,8 +2325,8 @@ namespace EvroVio
 
             // tab 3
             _logger.Debug("   Extracting Servers from Registry (cmu result)");
-            string[] lineBreak1 = new string[] { "\r\n" };
-            string[] serversPara = result.Split(lineBreak1, StringSplitOptions.None);
+            string[] lineBreak = new string[] { "\r\n" };
+            string[] serversPara = result.Split(lineBreak, StringSplitOptions.None);
             for (int i = 1; i < serversPara.Count(); i++)
             {
                 string newServer = serversPara[i].Trim();

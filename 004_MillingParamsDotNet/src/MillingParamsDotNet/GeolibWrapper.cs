@@ -266,17 +266,16 @@ namespace MillingParamsDotNet
             double gRampAngle = PepsApi.GeolibWrapperMethods.GetRampAngle(this.geolib);
             GC.KeepAlive(this);
             args[7] = gRampAngle;
-            double d1 = PepsApi.GeolibWrapperMethods.GetAdaptiveRoughingLinkClearanceHeight(this.geolib);
+            double gAdaptiveRoughingLinkClearanceHeight = PepsApi.GeolibWrapperMethods.GetAdaptiveRoughingLinkClearanceHeight(this.geolib);
             GC.KeepAlive(this);
-            args[8] = d1;
-            double d2 = PepsApi.GeolibWrapperMethods.GetAdaptiveRoughingLinkLengthThresholdFactor(this.geolib);
+            args[8] = gAdaptiveRoughingLinkClearanceHeight;
+            double gAdaptiveRoughingLinkLengthThresholdFactor = PepsApi.GeolibWrapperMethods.GetAdaptiveRoughingLinkLengthThresholdFactor(this.geolib);
             GC.KeepAlive(this);
-            args[9] = d2;
+            args[9] = gAdaptiveRoughingLinkLengthThresholdFactor;
             // The last slot is always 0 and stands in no engine value.
             args[10] = 0;
 
-            String tRes = "";
-            tRes = String.Format("{0} {1} {2} {3} {4} {5} {6} {7} {8} {9} {10}", args);
+            String tRes = String.Format("{0} {1} {2} {3} {4} {5} {6} {7} {8} {9} {10}", args);
             // Formatting uses the current culture, so a decimal comma becomes a point. For example
             // "2,5" turns into "2.5". Any other comma in the output would be changed as well.
             tRes = tRes.Replace(",", ".");

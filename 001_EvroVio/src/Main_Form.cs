@@ -1254,11 +1254,11 @@ namespace EvroVio
                 foreach (var type in ctypes)
                 {
                     string ctype = "";
-                    if (type.firmcode == (uint)_config.LegitFirmCodes[0])
+                    if (type.firmcode == _config.LegitFirmCodes[0])
                     {
                         type.name = _config.CompanyName + " CmDongle";
                     }
-                    if (type.firmcode == (uint)_config.LegitFirmCodes[2])
+                    if (type.firmcode == _config.LegitFirmCodes[2])
                     {
                         if (type.name == "")
                         {
@@ -1433,13 +1433,13 @@ namespace EvroVio
 
 
             // legacy handling of firmcode                     
-            if (chosenConType.firmcode == (uint)_config.LegitFirmCodes[0])
+            if (chosenConType.firmcode == _config.LegitFirmCodes[0])
             {
                 _logger.Debug("   --> Legacy Dongle Type selected.");
             }
 
             CodeMeterWrapper cmcHelper = new CodeMeterWrapper(chosenConType);
-            string[] containerList = cmcHelper.GetCmContainerList2((uint)_config.LegitFirmCodes[0], (uint)_config.LegitFirmCodes[2]);
+            string[] containerList = cmcHelper.GetCmContainerList2(_config.LegitFirmCodes[0], _config.LegitFirmCodes[2]);
             _logger.Debug(string.Format(" * Found containers with specified container type: {0}", containerList.Length));
 
             // Add items from path
@@ -1655,7 +1655,7 @@ namespace EvroVio
             processcounter++;
             actualStep = string.Format("({0}) Getting License from Server", processcounter);
             _logger.Debug(" " + actualStep);
-            response = gmngr.DoActivation(ticket, (uint)cmContainerType.firmcode, request, licensesIds, cmContainerType.cmactid, activate_cmserial, out lu);
+            response = gmngr.DoActivation(ticket, cmContainerType.firmcode, request, licensesIds, cmContainerType.cmactid, activate_cmserial, out lu);
             if (response != JsonReturnType.Ok)
             {
                 // lu can be null after a failed call, in which case the return code passed on is
@@ -1920,7 +1920,7 @@ namespace EvroVio
             // 2nd Step
             actualStep = "(2) Getting License from Server";
             _logger.Info(" " + actualStep);
-            response = gmngr.DoDeactivation(ticket, (uint)cmContainerType.firmcode, request, licensesIds, cmContainerType.cmactid, serial, out JsonUpdate lu);
+            response = gmngr.DoDeactivation(ticket, cmContainerType.firmcode, request, licensesIds, cmContainerType.cmactid, serial, out JsonUpdate lu);
             if (response != JsonReturnType.Ok)
             {
                 StepFailProcess(process_deactivation, actualStep, response);
@@ -2052,7 +2052,7 @@ namespace EvroVio
             processcounter++;
             actualStep = string.Format("({0}) Getting License from Server", processcounter);
             _logger.Debug(" " + actualStep);
-            response = gmngr.DoAutoUpdate((uint)cmContainerType.firmcode, activate_cmserial, request, cmContainerType.cmactid, out lu);
+            response = gmngr.DoAutoUpdate(cmContainerType.firmcode, activate_cmserial, request, cmContainerType.cmactid, out lu);
             if (response != JsonReturnType.Ok)
             {
                 StepFailProcess(process_autoUpdate, actualStep, response, (uint)(lu?.returnmessage?.returncode ?? 0));

@@ -11,20 +11,20 @@ namespace MillingParamsDotNet
     /// </summary>
     public class ToolList : IDisposable
     {
-        private unsafe PepsApi.ToolList* dict;
+        private unsafe PepsApi.ToolList* list;
         private List<ToolVars> toolvars;
 
         public unsafe ToolList()
         {
             // The numeric argument is passed to the engine unchanged.
-            dict = PepsApi.ToolListMethods.CreateToolList(0x6B16);
+            list = PepsApi.ToolListMethods.CreateToolList(0x6B16);
             toolvars = new List<ToolVars>();
             // The size is read on every pass. If the native list changed size, this count and
             // toolvars could drift apart.
-            for (int i = 0; i < PepsApi.ToolListMethods.GetToolSize(dict); i++)
+            for (int i = 0; i < PepsApi.ToolListMethods.GetToolSize(list); i++)
             {
                 // Passes -1 as the last argument when asking for each tool's TOOL_SECTION.
-                PepsApi.ToolSection* section = (PepsApi.ToolSection*)OperationBaseMethods.GetSection((PepsApi.OperationBase*)PepsApi.ToolListMethods.GetToolAt(this.dict, i), PepsApi.SectionType.TOOL_SECTION, -1);
+                PepsApi.ToolSection* section = (PepsApi.ToolSection*)OperationBaseMethods.GetSection((PepsApi.OperationBase*)PepsApi.ToolListMethods.GetToolAt(this.list, i), PepsApi.SectionType.TOOL_SECTION, -1);
                 toolvars.Add(new ToolVars(section));
             }
             GC.KeepAlive(this);
@@ -68,7 +68,7 @@ namespace MillingParamsDotNet
         /// </summary>
         public unsafe int GetCount()
         {
-            int tRes = PepsApi.ToolListMethods.GetToolSize(this.dict);
+            int tRes = PepsApi.ToolListMethods.GetToolSize(this.list);
             GC.KeepAlive(this);
             return tRes;
         }

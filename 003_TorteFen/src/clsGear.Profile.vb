@@ -53,7 +53,7 @@ Partial Friend Class clsGear
         ' take the span limits Ls, internal gears the gap limits Le.
         If StdStrPFind(ms_GPV, "(zw)") > -1 OrElse StdStrPFind(ms_GPV, "(w)") > -1 Then
             ' Wenn die Anzahl zw gesucht ist
-            If mi_GT = CType(0, Int32) Then
+            If mi_GT = 0 Then
                 ' Wenn ein Außenzahnrad berechnet werden soll
                 Call Cal_WLimit(md_LwMax, md_a, md_m, md_LsMax, md_z, md_zw)
                 Call Cal_WLimit(md_LwMin, md_a, md_m, md_LsMin, md_z, md_zw)
@@ -102,7 +102,7 @@ Partial Friend Class clsGear
 
             ' For internal gears the shown x bounds are negated and swapped. Example: LxMin = -0.2
             ' and LxMax = 0.8 are shown as "-0.8 < x < 0.2", matching the sign flip in xGet.
-            If mi_GT = CType(0, Int32) Then
+            If mi_GT = 0 Then
                 ms_ErrDes = DblToStdStr(md_LxMin) & " < " & ms_ErrVar & " < " & DblToStdStr(md_LxMax)
             Else
                 ' Bei Innenzahnrädern
@@ -114,7 +114,7 @@ Partial Friend Class clsGear
         ElseIf StdStrPFind(ms_GPV, "(v)") > -1 Then
             If Not (md_LvMin < md_v And md_v < md_LvMax) Then
                 ms_ErrVar = "v"
-                If mi_GT = CType(0, Int32) Then
+                If mi_GT = 0 Then
                     ms_ErrDes = DblToStdStr(md_LvMin) & " < " & ms_ErrVar & " < " & DblToStdStr(md_LvMax)
                 Else
                     ' Bei Innenzahnrädern
@@ -127,7 +127,7 @@ Partial Friend Class clsGear
             If Not (md_LsMin < md_s And md_s < md_LsMax) Then
                 ' For internal gears the s bounds are reported under the name e (and the e bounds
                 ' under s below). The bounds themselves are not negated.
-                If mi_GT = CType(0, Int32) Then
+                If mi_GT = 0 Then
                     ms_ErrVar = "s"
                 Else
                     ms_ErrVar = "e"
@@ -139,7 +139,7 @@ Partial Friend Class clsGear
 
         ElseIf StdStrPFind(ms_GPV, "(e)") > -1 Then
             If Not (md_LeMin < md_e And md_e < md_LeMax) Then
-                If mi_GT = CType(0, Int32) Then
+                If mi_GT = 0 Then
                     ms_ErrVar = "e"
                 Else
                     ms_ErrVar = "s"
@@ -151,7 +151,7 @@ Partial Friend Class clsGear
 
         ElseIf StdStrPFind(ms_GPV, "(sb)") > -1 Then
             If Not (md_LsbMin < md_sb And md_sb < md_LsbMax) Then
-                If mi_GT = CType(0, Int32) Then
+                If mi_GT = 0 Then
                     ms_ErrVar = "sb"
                 Else
                     ms_ErrVar = "eb"
@@ -163,7 +163,7 @@ Partial Friend Class clsGear
 
         ElseIf StdStrPFind(ms_GPV, "(eb)") > -1 Then
             If Not (md_LebMin < md_eb And md_eb < md_LebMax) Then
-                If mi_GT = CType(0, Int32) Then
+                If mi_GT = 0 Then
                     ms_ErrVar = "eb"
                 Else
                     ms_ErrVar = "sb"
@@ -240,7 +240,7 @@ Partial Friend Class clsGear
                 'Wenn der Roller (rma) letzter Parameter ist
                 If Not (md_LrmaMin < md_rma And md_rma < md_LrmaMax) Then
                     ms_ErrVar = "rma"
-                    If mi_GT = CType(0, Int32) Then
+                    If mi_GT = 0 Then
                         ls_Var = "Ma"
                     Else
                         ls_Var = "Mi"
@@ -273,7 +273,7 @@ Partial Friend Class clsGear
                StdStrPFind(ms_GPV, "(rma)") = 0 Then
                 If Not (md_rmaMin < md_rma And md_rma < md_rmaMax) Then
                     ms_ErrVar = "rma"
-                    If mi_GT = CType(0, Int32) Then
+                    If mi_GT = 0 Then
                         ls_Var = "Ma"
                     Else
                         ls_Var = "Mi"
@@ -407,34 +407,34 @@ Partial Friend Class clsGear
 
         mb_GSV = False 'Mit dem Prüfen mb_GSV = true sollte nie ein mb_GSV = False dazwischen gesezt werden.
 
-        md_LxMin = CType(0, Double)
-        md_LxMax = CType(0, Double)
-        md_LsMin = CType(0, Double) 'Spannmaß
-        md_LsMax = CType(0, Double)
-        md_LeMin = CType(0, Double) 'Zahndicke
-        md_LeMax = CType(0, Double)
-        md_LsbMin = CType(0, Double) 'Grundspannmaß
-        md_LsbMax = CType(0, Double)
-        md_LebMin = CType(0, Double) 'Grundzahndicke
-        md_LebMax = CType(0, Double)
-        md_LzwMin = CType(0, Double) 'Anzahl der Zähne über Zwischenmaß
-        md_LzwMax = CType(0, Double)
-        md_LwMin = CType(0, Double) 'Zwischenmaß
-        md_LwMax = CType(0, Double)
-        md_LrdMin = CType(0, Double) 'Rollenmaß
-        md_LrdMax = CType(0, Double)
-        md_LrdmMin = CType(0, Double) 'Kleines Rollenmaß
-        md_LrdmMax = CType(0, Double)
-        md_LrmaMin = CType(0, Double) 'Mikromaß
-        md_LrmaMax = CType(0, Double)
-        md_rdMin = CType(0, Double) 'Rollendurchmesser
-        md_rdMax = CType(0, Double)
-        md_rdmMin = CType(0, Double) 'Kleiner Rollendurchmesser
-        md_rdmMax = CType(0, Double)
-        md_rmaMin = CType(0, Double) 'Mikro-Durchmesser
-        md_rmaMax = CType(0, Double)
+        md_LxMin = 0
+        md_LxMax = 0
+        md_LsMin = 0 'Spannmaß
+        md_LsMax = 0
+        md_LeMin = 0 'Zahndicke
+        md_LeMax = 0
+        md_LsbMin = 0 'Grundspannmaß
+        md_LsbMax = 0
+        md_LebMin = 0 'Grundzahndicke
+        md_LebMax = 0
+        md_LzwMin = 0 'Anzahl der Zähne über Zwischenmaß
+        md_LzwMax = 0
+        md_LwMin = 0 'Zwischenmaß
+        md_LwMax = 0
+        md_LrdMin = 0 'Rollenmaß
+        md_LrdMax = 0
+        md_LrdmMin = 0 'Kleines Rollenmaß
+        md_LrdmMax = 0
+        md_LrmaMin = 0 'Mikromaß
+        md_LrmaMax = 0
+        md_rdMin = 0 'Rollendurchmesser
+        md_rdMax = 0
+        md_rdmMin = 0 'Kleiner Rollendurchmesser
+        md_rdmMax = 0
+        md_rmaMin = 0 'Mikro-Durchmesser
+        md_rmaMax = 0
 
-        md_LrmMin = CType(0, Double)
+        md_LrmMin = 0
 
         ' Flags 0 and 1 clear all inputs, ms_GPV and the error state. Any other flag zeroes only
         ' values not named in ms_GPV, so the given inputs survive. The limits are cleared in every
@@ -444,52 +444,52 @@ Partial Friend Class clsGear
 
             Call GearErrReset("x;v;s;e;sb;eb;zw;w;rd;rdm;rma")
 
-            md_x = CType(0, Double) 'Profilverschiebungsfaktor
-            md_v = CType(0, Double) 'Sehnenmaß in PD_M
-            md_s = CType(0, Double) 'Spannmaß
-            md_e = CType(0, Double) 'Zahndicke
-            md_sb = CType(0, Double) 'Grundspannmaß
-            md_eb = CType(0, Double) 'Grundzahndicke
-            md_zw = CType(0, Double) 'Anzahl der Zähne über Zwischenmaß
-            md_w = CType(0, Double) 'Zwischenmaß
-            md_rd = CType(0, Double) 'Rollenmaß
-            md_rdm = CType(0, Double) 'Kleines Rollenmaß
-            md_rma = CType(0, Double) 'Mikromaß
+            md_x = 0 'Profilverschiebungsfaktor
+            md_v = 0 'Sehnenmaß in PD_M
+            md_s = 0 'Spannmaß
+            md_e = 0 'Zahndicke
+            md_sb = 0 'Grundspannmaß
+            md_eb = 0 'Grundzahndicke
+            md_zw = 0 'Anzahl der Zähne über Zwischenmaß
+            md_w = 0 'Zwischenmaß
+            md_rd = 0 'Rollenmaß
+            md_rdm = 0 'Kleines Rollenmaß
+            md_rma = 0 'Mikromaß
 
         Else
             ' i_Flag = 2
             If StdStrPFind(ms_GPV, "(x)") = -1 Then
-                md_x = CType(0, Double)
+                md_x = 0
             End If
             If StdStrPFind(ms_GPV, "(v)") = -1 Then
-                md_v = CType(0, Double)
+                md_v = 0
             End If
             If StdStrPFind(ms_GPV, "(s)") = -1 Then
-                md_s = CType(0, Double)
+                md_s = 0
             End If
             If StdStrPFind(ms_GPV, "(e)") = -1 Then
-                md_e = CType(0, Double)
+                md_e = 0
             End If
             If StdStrPFind(ms_GPV, "(sb)") = -1 Then
-                md_sb = CType(0, Double)
+                md_sb = 0
             End If
             If StdStrPFind(ms_GPV, "(eb)") = -1 Then
-                md_eb = CType(0, Double)
+                md_eb = 0
             End If
             If StdStrPFind(ms_GPV, "(zw)") = -1 Then
-                md_zw = CType(0, Double)
+                md_zw = 0
             End If
             If StdStrPFind(ms_GPV, "(w)") = -1 Then
-                md_w = CType(0, Double)
+                md_w = 0
             End If
             If StdStrPFind(ms_GPV, "(rd)") = -1 Then
-                md_rd = CType(0, Double)
+                md_rd = 0
             End If
             If StdStrPFind(ms_GPV, "(rdm)") = -1 Then
-                md_rdm = CType(0, Double)
+                md_rdm = 0
             End If
             If StdStrPFind(ms_GPV, "(rma)") = -1 Then
-                md_rma = CType(0, Double)
+                md_rma = 0
             End If
 
         End If
@@ -506,7 +506,7 @@ Partial Friend Class clsGear
 
         ' Internal gears use the opposite sign of x.
         If pi_GearType <> 0 Then ' IZ
-            Return (CDbl(-1) * pd_x)
+            Return (-1 * pd_x)
         Else ' AZ
             Return pd_x
         End If
@@ -643,7 +643,7 @@ Partial Friend Class clsGear
 
             ' External and internal gears differ in the signs of ldmp and the ArcCos term. The
             ' internal branch first gets the gap e and only then converts it to s = m*pi - e.
-            If pi_GearType = CType(0, Int32) Then 'Wenn Außenradverzahnung
+            If pi_GearType = 0 Then 'Wenn Außenradverzahnung
                 ld_e_neu = (Sqrt(ldp ^ 2 - (pd_db / 2) ^ 2) - ldmp) * 2 / pd_db            'Formel 11
                 ld_alp_e_neu = ArcCos(pd_db / (2 * ldp)) - ld_e_neu
 
@@ -682,7 +682,7 @@ Partial Friend Class clsGear
         ' m = 0 yields x = 0 here instead of a division by zero. Example: v = 0.5, m = 2 gives x =
         ' 0.25.
         If pd_m = 0 Then
-            pd_x = CDbl(0)
+            pd_x = 0
         Else
             pd_x = pd_v / pd_m
         End If
@@ -754,7 +754,7 @@ Partial Friend Class clsGear
         Call Cal_delta(ld_Speak, pd_z)
 
         ' Formel (30) limits
-        If gi_GT = CType(0, Int32) Then ' AZ
+        If gi_GT = 0 Then ' AZ
 
             ld_x = pd_sb / pd_db
 
@@ -763,7 +763,7 @@ Partial Friend Class clsGear
 
             'ist Winkel größer als md_PI/2 oder kleiner ?
             If ld_eb < ld_teta Then
-                ld_teta = xPercent(ld_eb, CType(90, Double))
+                ld_teta = xPercent(ld_eb, 90)
             End If
 
             ld_ThetaZahnNeu = pd_eb / pd_db

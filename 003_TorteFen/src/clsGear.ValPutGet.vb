@@ -14,14 +14,14 @@ Partial Friend Class clsGear
 
         ' The key is passed through ParaGet first, so the cases below match its output rather than
         ' the caller's spelling. The bracketed form is the key that the profile setting calls use.
-        Dim d_Val1 As Double = ValGetDbl(s_Para)
+        Dim d_PValOld As Double = ValGetDbl(s_Para)
         s_Para = ParaGet(s_Para)
-        Dim s_Para1 As String = "(" & s_Para & ")"
+        Dim s_Para_Out_final As String = "(" & s_Para & ")"
 
         ' The value is stored only when it differs from what ValGetDbl currently reports for the
         ' key. Repeating a value therefore does nothing, and it does not push a profile setting
         ' even when b_PSet is True. Keys with no case below are ignored without an error.
-        If d_Val <> d_Val1 Then
+        If d_Val <> d_PValOld Then
             Select Case s_Para
                 Case "gstd" 'angegebener Modul bzw. Mittelbekreismodul
                     mi_GStd = CInt(d_Val)
@@ -58,26 +58,26 @@ Partial Friend Class clsGear
             
                     ' The profile setting always receives md_m, whichever form of the module was
                     ' entered.
-                    If b_PSet = True Then GearPSet(s_Para1, md_m)
+                    If b_PSet = True Then GearPSet(s_Para_Out_final, md_m)
 
                 Case "z"
                     md_z = d_Val
-                    If b_PSet = True Then GearPSet(s_Para1, md_z)
+                    If b_PSet = True Then GearPSet(s_Para_Out_final, md_z)
 
                 Case "d"
                     md_d = d_Val
-                    If b_PSet = True Then GearPSet(s_Para1, md_d)
+                    If b_PSet = True Then GearPSet(s_Para_Out_final, md_d)
 
                 Case "a"
                     ' Angles arrive in degrees. They are kept both in degrees and in radians, and
                     ' the profile setting gets the radian value.
                     md_aDeg = d_Val
                     md_a = DegToRad(md_aDeg)
-                    If b_PSet = True Then GearPSet(s_Para1, md_a)
+                    If b_PSet = True Then GearPSet(s_Para_Out_final, md_a)
 
                 Case "db"
                     md_db = d_Val
-                    If b_PSet = True Then GearPSet(s_Para1, md_db)
+                    If b_PSet = True Then GearPSet(s_Para_Out_final, md_db)
 
                 Case "v"
                     ' For helical gears (gt not 0) v and x are stored with inverted sign, and
@@ -90,7 +90,7 @@ Partial Friend Class clsGear
                         md_v = (-1) * d_Val
                     End If
 
-                    If b_PSet = True Then GearVPSet(s_Para1, md_v)
+                    If b_PSet = True Then GearVPSet(s_Para_Out_final, md_v)
 
                 Case "x"
                     If mi_GT = 0 Then
@@ -101,84 +101,84 @@ Partial Friend Class clsGear
 
                     ' GearVPSet receives the stored value, so for helical gears it gets the
                     ' inverted sign, not the value that was passed in.
-                    If b_PSet = True Then GearVPSet(s_Para1, md_x)
+                    If b_PSet = True Then GearVPSet(s_Para_Out_final, md_x)
 
                 Case "s"
                     md_s = d_Val
-                    If b_PSet = True Then GearVPSet(s_Para1, md_s)
+                    If b_PSet = True Then GearVPSet(s_Para_Out_final, md_s)
 
                 Case "e"
                     md_e = d_Val
-                    If b_PSet = True Then GearVPSet(s_Para1, md_e)
+                    If b_PSet = True Then GearVPSet(s_Para_Out_final, md_e)
 
                 Case "sb"
                     md_sb = d_Val
-                    If b_PSet = True Then GearVPSet(s_Para1, md_sb)
+                    If b_PSet = True Then GearVPSet(s_Para_Out_final, md_sb)
 
                 Case "eb"
                     md_eb = d_Val
-                    If b_PSet = True Then GearVPSet(s_Para1, md_eb)
+                    If b_PSet = True Then GearVPSet(s_Para_Out_final, md_eb)
 
                 Case "zw"
                     md_zw = d_Val
-                    If b_PSet = True Then GearVPSet(s_Para1, md_zw)
+                    If b_PSet = True Then GearVPSet(s_Para_Out_final, md_zw)
 
                 Case "w"
                     md_w = d_Val
-                    If b_PSet = True Then GearVPSet(s_Para1, md_w)
+                    If b_PSet = True Then GearVPSet(s_Para_Out_final, md_w)
 
                 Case "rd"
                     md_rd = d_Val
-                    If b_PSet = True Then GearVPSet(s_Para1, md_rd)
+                    If b_PSet = True Then GearVPSet(s_Para_Out_final, md_rd)
 
                 Case "rdm"
                     md_rdm = d_Val
-                    If b_PSet = True Then GearVPSet(s_Para1, md_rdm)
+                    If b_PSet = True Then GearVPSet(s_Para_Out_final, md_rdm)
 
                 Case "rma"
                     md_rma = d_Val
-                    If b_PSet = True Then GearVPSet(s_Para1, md_rma)
+                    If b_PSet = True Then GearVPSet(s_Para_Out_final, md_rma)
 
 
                 Case "da"
                     md_da = d_Val
-                    If b_PSet = True Then GearDPSet(s_Para1, md_da)
+                    If b_PSet = True Then GearDPSet(s_Para_Out_final, md_da)
 
                 Case "df"
                     md_df = d_Val
-                    If b_PSet = True Then GearDPSet(s_Para1, md_df)
+                    If b_PSet = True Then GearDPSet(s_Para_Out_final, md_df)
 
 
                 Case "dar"
                     md_dar = d_Val
-                    If b_PSet = True Then GearBCPSet(s_Para1, md_dar)
+                    If b_PSet = True Then GearBCPSet(s_Para_Out_final, md_dar)
 
 
                 Case "dafd"
                     md_dafd = d_Val
-                    If b_PSet = True Then GearBCPSet(s_Para1, md_dafd)
+                    If b_PSet = True Then GearBCPSet(s_Para_Out_final, md_dafd)
 
 
                 Case "dafa"
                     md_dafaDeg = d_Val
                     md_dafa = DegToRad(md_dafaDeg)
-                    If b_PSet = True Then GearBCPSet(s_Para1, md_dafa)
+                    If b_PSet = True Then GearBCPSet(s_Para_Out_final, md_dafa)
 
 
                 Case "dfr"
                     md_dfr = d_Val
-                    If b_PSet = True Then GearBCPSet(s_Para1, md_dfr)
+                    If b_PSet = True Then GearBCPSet(s_Para_Out_final, md_dfr)
 
 
                 Case "dffd"
                     md_dffd = d_Val
-                    If b_PSet = True Then GearBCPSet(s_Para1, md_dffd)
+                    If b_PSet = True Then GearBCPSet(s_Para_Out_final, md_dffd)
 
 
                 Case "dffa"
                     md_dffaDeg = d_Val
                     md_dffa = DegToRad(md_dffaDeg)
-                    If b_PSet = True Then GearBCPSet(s_Para1, md_dffa)
+                    If b_PSet = True Then GearBCPSet(s_Para_Out_final, md_dffa)
 
 
                 ' From here on, values are only stored. No profile setting is pushed, whatever

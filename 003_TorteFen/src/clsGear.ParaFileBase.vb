@@ -18,28 +18,28 @@ Partial Friend Class clsGear
     Public Function XmlParameterLoad(ByRef s_File As String) As Boolean
         ' The extension is compared ignoring case, so a ".XML" file is read as XML too.
         If s_File.EndsWith(".xml", StringComparison.OrdinalIgnoreCase) Then
-            Dim xmlreader1 As XmlReader
+            Dim objXmlReader As XmlReader
             ' With no resolver, external entities and DTDs are not fetched.
-            xmlreader1 = New XmlTextReader(s_File) With {.XmlResolver = Nothing}
+            objXmlReader = New XmlTextReader(s_File) With {.XmlResolver = Nothing}
 
 
-            Do While (xmlreader1.Read())
-                Select Case xmlreader1.NodeType
+            Do While (objXmlReader.Read())
+                Select Case objXmlReader.NodeType
                     Case XmlNodeType.Element 'Display beginning of element.
-                        Select Case xmlreader1.Name.ToLower
+                        Select Case objXmlReader.Name.ToLower
                             ' Attributes of other elements, including the "gear" and "parameter"
                             ' wrappers, are ignored. Element names are compared in lower case;
                             ' attribute names go through as written.
                             Case "geometry", "base", "main", "profil", "diameter", "blend_chamfer", "testing_mass"
-                                If xmlreader1.AttributeCount > 0 Then
-                                    Do While (xmlreader1.MoveToNextAttribute())
-                                        ValPut(xmlreader1.Name, xmlreader1.Value, False)
+                                If objXmlReader.AttributeCount > 0 Then
+                                    Do While (objXmlReader.MoveToNextAttribute())
+                                        ValPut(objXmlReader.Name, objXmlReader.Value, False)
                                     Loop
                                 End If
                         End Select
                 End Select
             Loop
-            xmlreader1.Close()
+            objXmlReader.Close()
         Else
             'geometry_gear_xml_file_ver_31 .gxml
             Dim dic As New Dictionary(Of String, Dictionary(Of String, String))(StringComparer.OrdinalIgnoreCase)
@@ -49,8 +49,8 @@ Partial Friend Class clsGear
             ' leaves line as Nothing, and Trim throws.
             Dim line As String = sr.ReadLine
             Dim ch As Char() = "="
-            Dim str1 As String = String.Empty
-            Dim str2 As String = String.Empty
+            Dim s_Key As String = String.Empty
+            Dim s_Value As String = String.Empty
 
             Do
 
@@ -70,13 +70,13 @@ Partial Friend Class clsGear
                             Dim vals As String()
                             ' Split into at most two parts, so values may themselves contain "=".
                             vals = line.Split(ch, 2)
-                            str1 = vals(0).Trim
-                            str2 = vals(1).Trim
+                            s_Key = vals(0).Trim
+                            s_Value = vals(1).Trim
                             ' For duplicate keys the last one wins.
-                            If dic.Item(section).ContainsKey(str1) Then
-                                dic.Item(section)(str1) = str2
+                            If dic.Item(section).ContainsKey(s_Key) Then
+                                dic.Item(section)(s_Key) = s_Value
                             Else
-                                dic.Item(section).Add(str1, str2)
+                                dic.Item(section).Add(s_Key, s_Value)
                             End If
                         End If
                     End If

@@ -468,26 +468,26 @@ Partial Friend Class clsGear
 
             ' The sections are written in this fixed order, each holding one element per entity.
             .WriteStartElement(("DrawEntities"))
-            For Each objE1 In o_Gear.DrawEntities
-                XmlGeometrySave2(objXmlTextWriter, objE1)
+            For Each objE In o_Gear.DrawEntities
+                XmlGeometrySaveEntity(objXmlTextWriter, objE)
             Next
             .WriteEndElement()
 
             .WriteStartElement(("DrawEntitiesAxes"))
-            For Each objE1 In o_Gear.DrawEntitiesAxes
-                XmlGeometrySave2(objXmlTextWriter, objE1)
+            For Each objE In o_Gear.DrawEntitiesAxes
+                XmlGeometrySaveEntity(objXmlTextWriter, objE)
             Next
             .WriteEndElement()
 
             .WriteStartElement(("DrawEntitiesTMAcrossTeeth"))
-            For Each objE1 In o_Gear.DrawEntitiesTMAcrossTeeth
-                XmlGeometrySave2(objXmlTextWriter, objE1)
+            For Each objE In o_Gear.DrawEntitiesTMAcrossTeeth
+                XmlGeometrySaveEntity(objXmlTextWriter, objE)
             Next
             .WriteEndElement()
 
             .WriteStartElement(("DrawEntitiesTMRoller"))
-            For Each objE1 In o_Gear.DrawEntitiesTMRoller
-                XmlGeometrySave2(objXmlTextWriter, objE1)
+            For Each objE In o_Gear.DrawEntitiesTMRoller
+                XmlGeometrySaveEntity(objXmlTextWriter, objE)
             Next
             .WriteEndElement()
 
@@ -502,7 +502,7 @@ Partial Friend Class clsGear
 
     End Function
 
-    Private Sub XmlGeometrySave2(ByRef objXML As XmlTextWriter, ByRef objEntity As Object)
+    Private Sub XmlGeometrySaveEntity(ByRef objXML As XmlTextWriter, ByRef objEntity As Object)
         With objXML
             ' An entity of any type not listed here is written as nothing.
             If TypeOf objEntity Is GearArc Then
@@ -527,12 +527,12 @@ Partial Friend Class clsGear
                 .WriteEndElement()
 
             ElseIf TypeOf objEntity Is GearEvolute Then
-                Dim E1 As GearEvolute = objEntity
+                Dim oneEvolute As GearEvolute = objEntity
                 .WriteStartElement(("GearEvolute"))
-                .WriteAttributeString(("StartTangente"), DblToStdStr(E1.StartTangente))
-                .WriteAttributeString(("EndTangente"), DblToStdStr(E1.EndTangente))
+                .WriteAttributeString(("StartTangente"), DblToStdStr(oneEvolute.StartTangente))
+                .WriteAttributeString(("EndTangente"), DblToStdStr(oneEvolute.EndTangente))
                 ' Each involute point is written together with its tangent vector.
-                For Each pv As Point3d_Vector3d In E1.PVList
+                For Each pv As Point3d_Vector3d In oneEvolute.PVList
                     .WriteStartElement(("Point3d_Vector3d"))
                     .WriteAttributeString(("Point3d.x"), DblToStdStr(pv.P.x))
                     .WriteAttributeString(("Point3d.y"), DblToStdStr(pv.P.y))
@@ -545,20 +545,20 @@ Partial Friend Class clsGear
                 .WriteEndElement()
 
             ElseIf TypeOf objEntity Is GearLine Then
-                Dim L1 As GearLine = objEntity
+                Dim oneLine As GearLine = objEntity
                 .WriteStartElement(("GearLine"))
-                .WriteAttributeString(("StartPoint.x"), DblToStdStr(L1.StartPoint.x))
-                .WriteAttributeString(("StartPoint.y"), DblToStdStr(L1.StartPoint.y))
-                .WriteAttributeString(("StartPoint.z"), DblToStdStr(L1.StartPoint.z))
-                .WriteAttributeString(("EndPoint.x"), DblToStdStr(L1.EndPoint.x))
-                .WriteAttributeString(("EndPoint.y"), DblToStdStr(L1.EndPoint.y))
-                .WriteAttributeString(("EndPoint.z"), DblToStdStr(L1.EndPoint.z))
+                .WriteAttributeString(("StartPoint.x"), DblToStdStr(oneLine.StartPoint.x))
+                .WriteAttributeString(("StartPoint.y"), DblToStdStr(oneLine.StartPoint.y))
+                .WriteAttributeString(("StartPoint.z"), DblToStdStr(oneLine.StartPoint.z))
+                .WriteAttributeString(("EndPoint.x"), DblToStdStr(oneLine.EndPoint.x))
+                .WriteAttributeString(("EndPoint.y"), DblToStdStr(oneLine.EndPoint.y))
+                .WriteAttributeString(("EndPoint.z"), DblToStdStr(oneLine.EndPoint.z))
                 .WriteEndElement()
 
             ElseIf TypeOf objEntity Is GearLines Then
-                Dim L2 As GearLines = objEntity
+                Dim oneLines As GearLines = objEntity
                 .WriteStartElement(("GearLines"))
-                For Each pv As Point3d_Vector3d In L2.PVList
+                For Each pv As Point3d_Vector3d In oneLines.PVList
                     .WriteStartElement(("Point3d_Vector3d"))
                     .WriteAttributeString(("Point3d.x"), DblToStdStr(pv.P.x))
                     .WriteAttributeString(("Point3d.y"), DblToStdStr(pv.P.y))

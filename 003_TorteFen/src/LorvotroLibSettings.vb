@@ -183,20 +183,20 @@ Public Class LorvotroLibSettings
                                 writer.WriteEndElement()
                             Next
                         ElseIf strMyTypeInfo = "Dictionary" Then
-                            Dim objValue1 As IEnumerator
-                            Dim objValue2 As Object
-                            objValue1 = CType(e.Value, IDictionary).GetEnumerator()
-                            While objValue1.MoveNext()
-                                objValue2 = objValue1.Current
+                            Dim objEnumerator As IEnumerator
+                            Dim objEntry As Object
+                            objEnumerator = CType(e.Value, IDictionary).GetEnumerator()
+                            While objEnumerator.MoveNext()
+                                objEntry = objEnumerator.Current
                                 writer.WriteStartElement("Item")
-                                writer.WriteAttributeString("Key", objValue2.Key)
-                                writer.WriteAttributeString("MyType", GetTypeInfo(objValue2.Value.GetType()))
-                                writer.WriteAttributeString("Type", objValue2.Value.GetType().AssemblyQualifiedName)
-                                objType = objValue2.Value.GetType()
+                                writer.WriteAttributeString("Key", objEntry.Key)
+                                writer.WriteAttributeString("MyType", GetTypeInfo(objEntry.Value.GetType()))
+                                writer.WriteAttributeString("Type", objEntry.Value.GetType().AssemblyQualifiedName)
+                                objType = objEntry.Value.GetType()
                                 If objType Is GetType(String) Then
-                                    strString = CType(objValue2.Value, String)
+                                    strString = CType(objEntry.Value, String)
                                 Else
-                                    strString = TypeDescriptor.GetConverter(objType).ConvertToInvariantString(objValue2.Value)
+                                    strString = TypeDescriptor.GetConverter(objType).ConvertToInvariantString(objEntry.Value)
                                 End If
                                 writer.WriteAttributeString("Value", strString)
                                 writer.WriteEndElement()

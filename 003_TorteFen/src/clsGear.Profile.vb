@@ -595,9 +595,9 @@ Partial Friend Class clsGear
 
         Dim ld_s As Double
         Dim ld_e As Double
-        Dim ld_Speak As Double
+        Dim ld_delta As Double
 
-        Call Cal_delta(ld_Speak, pd_z)
+        Call Cal_delta(ld_delta, pd_z)
 
         ' The single-value branches need an exact match of ps_Ps. If no branch matches, ld_s keeps
         ' its default 0 and x is computed from s = 0.
@@ -637,7 +637,7 @@ Partial Friend Class clsGear
             ' Inverts the chord relation used in Cal_RollersBasisLimits: a chord of length pd_v2
             ' across angle delta lies on this radius. With delta = pi rad, sin(delta/2) = 1 and
             ' the radius is pd_v2 / 2.
-            Dim ldp As Double = ld_rd / (2 * Sin(ld_Speak / 2))                     'stellvertretender radius bez. p
+            Dim ldp As Double = ld_rd / (2 * Sin(ld_delta / 2))                     'stellvertretender radius bez. p
             Dim ldmp As Double = ld_v1 / 2                                          'meßradius stellvertret. bez. p
             Dim ld_alp_e_neu As Double = 0
 
@@ -736,7 +736,7 @@ Partial Friend Class clsGear
         ' Formel (30) limits
         Dim ld_eb As Double
         Dim ld_teta As Double
-        Dim ld_Speak As Double
+        Dim ld_delta As Double
 
         Dim ld_ThetaZahnNeu As Double
         Dim ld_x As Double
@@ -751,7 +751,7 @@ Partial Friend Class clsGear
         Dim ld_Lm As Double
         Dim ld_Lzw2 As Double
 
-        Call Cal_delta(ld_Speak, pd_z)
+        Call Cal_delta(ld_delta, pd_z)
 
         ' Formel (30) limits
         If gi_GT = 0 Then ' AZ
@@ -772,7 +772,7 @@ Partial Friend Class clsGear
             ld_LrmfMin = Pythagoras(pd_db / 2, pd_db / 2 * ld_teta + ld_LDxfMax / 2) 'Formel 36 nach [HG88], S.578
             ' Chord of the roller-centre circle across angle delta. With delta = pi rad this is
             ' the full diameter, 2 * ld_LrmfMin.
-            ld_Lrf = 2 * Sin(ld_Speak / 2) * ld_LrmfMin
+            ld_Lrf = 2 * Sin(ld_delta / 2) * ld_LrmfMin
             ld_Ld = ld_Lrf + ld_LDxfMax
 
             ' ld_teta is reset so the minimum values are taken at zero angle, while the maximum
@@ -788,7 +788,7 @@ Partial Friend Class clsGear
             ld_LrM = Pythagoras(pd_db / 2, pd_db / 2 * ld_teta + ld_LDxMin / 2)           'Formel 36 nach [HG88], S.578 
             pd_LrmMin = ld_LrM
 
-            ld_Lm = 2 * Sin(ld_Speak / 2) * ld_LrM
+            ld_Lm = 2 * Sin(ld_delta / 2) * ld_LrM
             ld_Lzw2 = ld_Lm + ld_LDxMin
 
         Else 'Gt <> 0 (IZ)
@@ -807,14 +807,14 @@ Partial Friend Class clsGear
             ld_LrM = pd_db / 2
             pd_LrmMin = ld_LrM
 
-            ld_Lm = 2 * Sin(ld_Speak / 2) * ld_LrM
+            ld_Lm = 2 * Sin(ld_delta / 2) * ld_LrM
             ' Internal gears subtract the roller size here, where external gears add it.
             ld_Lzw2 = ld_Lm - ld_LDxfMax
 
             ld_LDxMin = 0
 
             ld_LrmfMin = Pythagoras(pd_db / 2, pd_db / 2 * ld_teta - ld_LDxMin / 2)
-            ld_Lrf = 2 * Sin(ld_Speak / 2) * ld_LrmfMin
+            ld_Lrf = 2 * Sin(ld_delta / 2) * ld_LrmfMin
             ld_Ld = ld_Lrf - ld_LDxMin
 
         End If

@@ -248,12 +248,12 @@ Partial Class clsGear
             ' setters receive.
             Dim s_Para_Out_final As String = "(" & s_Para & ")"
 
-            ' Despite the name, this format uses "." as decimal and "," as group separator, so
-            ' parsing does not depend on the machine culture. Because group separators are
+            ' The standard format, as in DblFromStdStr: "." as decimal and "," as group separator,
+            ' so parsing does not depend on the machine culture. Because group separators are
             ' accepted, "1,5" parses as 15, not 1.5.
-            Dim objCultureDE As New System.Globalization.NumberFormatInfo()
-            objCultureDE.NumberDecimalSeparator = "."
-            objCultureDE.NumberGroupSeparator = ","
+            Dim objStdFormat As New System.Globalization.NumberFormatInfo()
+            objStdFormat.NumberDecimalSeparator = "."
+            objStdFormat.NumberGroupSeparator = ","
 
             ' Errorcenter
             If s_Para = "errvar" Then
@@ -268,10 +268,10 @@ Partial Class clsGear
             If s_Para = "gstd" Then : mi_GStd = Convert.ToInt32(s_Val) : Exit Sub : End If
 
             ' Allgemein
-            If s_Para = "nrtol" Then : md_NRTol = Convert.ToDouble(s_Val, objCultureDE) : Exit Sub : End If
-            If s_Para = "y" Then : md_y = Convert.ToDouble(s_Val, objCultureDE) : Exit Sub : End If
-            If s_Para = "c" Then : md_c = Convert.ToDouble(s_Val, objCultureDE) : Exit Sub : End If
-            If s_Para = "k" Then : md_k = Convert.ToDouble(s_Val, objCultureDE) : Exit Sub : End If
+            If s_Para = "nrtol" Then : md_NRTol = Convert.ToDouble(s_Val, objStdFormat) : Exit Sub : End If
+            If s_Para = "y" Then : md_y = Convert.ToDouble(s_Val, objStdFormat) : Exit Sub : End If
+            If s_Para = "c" Then : md_c = Convert.ToDouble(s_Val, objStdFormat) : Exit Sub : End If
+            If s_Para = "k" Then : md_k = Convert.ToDouble(s_Val, objStdFormat) : Exit Sub : End If
 
             ' GearData
             If s_Para = "gt" Then : mi_GT = Convert.ToInt32(s_Val) : Exit Sub : End If
@@ -280,10 +280,10 @@ Partial Class clsGear
                 ' reciprocal form and the module is derived from it. Set gstd first, because
                 ' changing it later does not recompute md_m or md_1m.
                 If mi_GStd = 0 Then
-                    md_m = Convert.ToDouble(s_Val, objCultureDE)
+                    md_m = Convert.ToDouble(s_Val, objStdFormat)
                     md_1m = Me.Reciprocal(md_m)
                 Else
-                    md_1m = Convert.ToDouble(s_Val, objCultureDE)
+                    md_1m = Convert.ToDouble(s_Val, objStdFormat)
                     md_m = Me.Reciprocal(md_1m)
                 End If
                 ' With b_PSet False the value is only stored locally and the gear model is not
@@ -295,21 +295,21 @@ Partial Class clsGear
                 Exit Sub
             End If
             If s_Para = "z" Then
-                md_z = Convert.ToDouble(s_Val, objCultureDE)
+                md_z = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearPSet(s_Para_Out_final, md_z)
                 End If
                 Exit Sub
             End If
             If s_Para = "d" Then
-                md_d = Convert.ToDouble(s_Val, objCultureDE)
+                md_d = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearPSet(s_Para_Out_final, md_d)
                 End If
                 Exit Sub
             End If
             If s_Para = "a" Then
-                md_aDeg = Convert.ToDouble(s_Val, objCultureDE)
+                md_aDeg = Convert.ToDouble(s_Val, objStdFormat)
                 ' Both degree and radian forms are kept, and the radian value is the one pushed to
                 ' the model.
                 md_a = DegToRad(md_aDeg)
@@ -319,7 +319,7 @@ Partial Class clsGear
                 Exit Sub
             End If
             If s_Para = "db" Then
-                md_db = Convert.ToDouble(s_Val, objCultureDE)
+                md_db = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearPSet(s_Para_Out_final, md_db)
                 End If
@@ -329,12 +329,12 @@ Partial Class clsGear
             ' DataProfil
             If s_Para = "v" Then
                 If mi_GT = 0 Then
-                    md_v = Convert.ToDouble(s_Val, objCultureDE)
+                    md_v = Convert.ToDouble(s_Val, objStdFormat)
                 Else
                     ' For a gear type other than 0, the profile shift entered is stored and pushed
                     ' negated, so "0.5" with gt = 1 becomes -0.5. Set gt before v or x, because
                     ' changing gt later does not flip values already stored.
-                    md_v = -1 * Convert.ToDouble(s_Val, objCultureDE)
+                    md_v = -1 * Convert.ToDouble(s_Val, objStdFormat)
                 End If
                 If b_PSet = True Then
                     GearVPSet(s_Para_Out_final, md_v)
@@ -343,9 +343,9 @@ Partial Class clsGear
             End If
             If s_Para = "x" Then
                 If mi_GT = 0 Then
-                    md_x = Convert.ToDouble(s_Val, objCultureDE)
+                    md_x = Convert.ToDouble(s_Val, objStdFormat)
                 Else
-                    md_x = -1 * Convert.ToDouble(s_Val, objCultureDE)
+                    md_x = -1 * Convert.ToDouble(s_Val, objStdFormat)
                 End If
 
                 If b_PSet = True Then
@@ -354,63 +354,63 @@ Partial Class clsGear
                 Exit Sub
             End If
             If s_Para = "s" Then
-                md_s = Convert.ToDouble(s_Val, objCultureDE)
+                md_s = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearVPSet(s_Para_Out_final, md_s)
                 End If
                 Exit Sub
             End If
             If s_Para = "e" Then
-                md_e = Convert.ToDouble(s_Val, objCultureDE)
+                md_e = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearVPSet(s_Para_Out_final, md_e)
                 End If
                 Exit Sub
             End If
             If s_Para = "sb" Then
-                md_sb = Convert.ToDouble(s_Val, objCultureDE)
+                md_sb = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearVPSet(s_Para_Out_final, md_sb)
                 End If
                 Exit Sub
             End If
             If s_Para = "eb" Then
-                md_eb = Convert.ToDouble(s_Val, objCultureDE)
+                md_eb = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearVPSet(s_Para_Out_final, md_eb)
                 End If
                 Exit Sub
             End If
             If s_Para = "zw" Then
-                md_zw = Convert.ToDouble(s_Val, objCultureDE)
+                md_zw = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearVPSet(s_Para_Out_final, md_zw)
                 End If
                 Exit Sub
             End If
             If s_Para = "w" Then
-                md_w = Convert.ToDouble(s_Val, objCultureDE)
+                md_w = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearVPSet(s_Para_Out_final, md_w)
                 End If
                 Exit Sub
             End If
             If s_Para = "rd" Then
-                md_rd = Convert.ToDouble(s_Val, objCultureDE)
+                md_rd = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearVPSet(s_Para_Out_final, md_rd)
                 End If
                 Exit Sub
             End If
             If s_Para = "rdm" Then
-                md_rdm = Convert.ToDouble(s_Val, objCultureDE)
+                md_rdm = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearVPSet(s_Para_Out_final, md_rdm)
                 End If
                 Exit Sub
             End If
             If s_Para = "rma" Then
-                md_rma = Convert.ToDouble(s_Val, objCultureDE)
+                md_rma = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearVPSet(s_Para_Out_final, md_rma)
                 End If
@@ -419,14 +419,14 @@ Partial Class clsGear
 
             ' Datapide
             If s_Para = "da" Then
-                md_da = Convert.ToDouble(s_Val, objCultureDE)
+                md_da = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearDPSet(s_Para_Out_final, md_da)
                 End If
                 Exit Sub
             End If
             If s_Para = "df" Then
-                md_df = Convert.ToDouble(s_Val, objCultureDE)
+                md_df = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearDPSet(s_Para_Out_final, md_df)
                 End If
@@ -435,21 +435,21 @@ Partial Class clsGear
 
             ' Data Beaker and Chamfering
             If s_Para = "dar" Then
-                md_dar = Convert.ToDouble(s_Val, objCultureDE)
+                md_dar = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearBCPSet(s_Para_Out_final, md_dar)
                 End If
                 Exit Sub
             End If
             If s_Para = "dafd" Then
-                md_dafd = Convert.ToDouble(s_Val, objCultureDE)
+                md_dafd = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearBCPSet(s_Para_Out_final, md_dafd)
                 End If
                 Exit Sub
             End If
             If s_Para = "dafa" Then
-                md_dafaDeg = Convert.ToDouble(s_Val, objCultureDE)
+                md_dafaDeg = Convert.ToDouble(s_Val, objStdFormat)
                 ' As for "a": degrees are kept in md_dafaDeg, and the radian value is stored and
                 ' pushed.
                 md_dafa = DegToRad(md_dafaDeg)
@@ -459,21 +459,21 @@ Partial Class clsGear
                 Exit Sub
             End If
             If s_Para = "dfr" Then
-                md_dfr = Convert.ToDouble(s_Val, objCultureDE)
+                md_dfr = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearBCPSet(s_Para_Out_final, md_dfr)
                 End If
                 Exit Sub
             End If
             If s_Para = "dffd" Then
-                md_dffd = Convert.ToDouble(s_Val, objCultureDE)
+                md_dffd = Convert.ToDouble(s_Val, objStdFormat)
                 If b_PSet = True Then
                     GearBCPSet(s_Para_Out_final, md_dffd)
                 End If
                 Exit Sub
             End If
             If s_Para = "dffa" Then
-                md_dffaDeg = Convert.ToDouble(s_Val, objCultureDE)
+                md_dffaDeg = Convert.ToDouble(s_Val, objStdFormat)
                 ' As for "a": degrees are kept in md_dffaDeg, and the radian value is stored and
                 ' pushed.
                 md_dffa = DegToRad(md_dffaDeg)
@@ -484,23 +484,23 @@ Partial Class clsGear
             End If
 
             ' Backlash
-            If s_Para = "tzw" Then : md_tzw = Convert.ToDouble(s_Val, objCultureDE) : Exit Sub : End If
-            If s_Para = "tw" Then : md_tw = Convert.ToDouble(s_Val, objCultureDE) : Exit Sub : End If
-            If s_Para = "trd" Then : md_trd = Convert.ToDouble(s_Val, objCultureDE) : Exit Sub : End If
-            If s_Para = "trdm" Then : md_trdm = Convert.ToDouble(s_Val, objCultureDE) : Exit Sub : End If
-            If s_Para = "trma" Then : md_trma = Convert.ToDouble(s_Val, objCultureDE) : Exit Sub : End If
-            If s_Para = "trdd" Then : md_trdd = Convert.ToDouble(s_Val, objCultureDE) : Exit Sub : End If
+            If s_Para = "tzw" Then : md_tzw = Convert.ToDouble(s_Val, objStdFormat) : Exit Sub : End If
+            If s_Para = "tw" Then : md_tw = Convert.ToDouble(s_Val, objStdFormat) : Exit Sub : End If
+            If s_Para = "trd" Then : md_trd = Convert.ToDouble(s_Val, objStdFormat) : Exit Sub : End If
+            If s_Para = "trdm" Then : md_trdm = Convert.ToDouble(s_Val, objStdFormat) : Exit Sub : End If
+            If s_Para = "trma" Then : md_trma = Convert.ToDouble(s_Val, objStdFormat) : Exit Sub : End If
+            If s_Para = "trdd" Then : md_trdd = Convert.ToDouble(s_Val, objStdFormat) : Exit Sub : End If
 
 
             ' restliche Parameter
             If s_Para = "not" Then : mi_NoT = Convert.ToInt32(s_Val) : Exit Sub : End If
             If s_Para = "evgeo" Then : mi_EvGeo = Convert.ToInt32(s_Val) : Exit Sub : End If
-            If s_Para = "evtol" Then : md_EvTol = Convert.ToDouble(s_Val, objCultureDE) : Exit Sub : End If
+            If s_Para = "evtol" Then : md_EvTol = Convert.ToDouble(s_Val, objStdFormat) : Exit Sub : End If
 
             If s_Para = "figurename" Then : ms_FigureName = s_Val : Exit Sub : End If
-            If s_Para = "xcentre" Then : md_XCentre = Convert.ToDouble(s_Val, objCultureDE) : Exit Sub : End If
-            If s_Para = "ycentre" Then : md_YCentre = Convert.ToDouble(s_Val, objCultureDE) : Exit Sub : End If
-            If s_Para = "angle" Then : md_Angle = Convert.ToDouble(s_Val, objCultureDE) : Exit Sub : End If
+            If s_Para = "xcentre" Then : md_XCentre = Convert.ToDouble(s_Val, objStdFormat) : Exit Sub : End If
+            If s_Para = "ycentre" Then : md_YCentre = Convert.ToDouble(s_Val, objStdFormat) : Exit Sub : End If
+            If s_Para = "angle" Then : md_Angle = Convert.ToDouble(s_Val, objStdFormat) : Exit Sub : End If
 
             ' DB GearPropety
             If s_Para = "gp" Then : ms_GP = s_Val : Exit Sub : End If

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The gear's parameters as one record (gears_obj.P): filled from clsGear by ParaGetAll, from a
+''' The gear's parameters as one record (gears_obj.P): filled from clsGear by GearGeoPGet, from a
 ''' parameter file by XmlGeometryLoad, and read by the drawing and the CAD output.
 ''' </summary>
 Class GearParaValue

@@ -107,7 +107,7 @@ Friend Module DialogHost
 
 End Module
 
-''' <summary>Issue "TorteFen dialog": the jobs run through dlgGear and uctrlGear as Gear.Main joins them.</summary>
+''' <summary>The jobs run through dlgGear and uctrlGear as Gear.Main joins them.</summary>
 Public Class DialogTests
 
     <Fact>

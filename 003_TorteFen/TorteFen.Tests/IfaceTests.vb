@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports TorteFen
 
-''' <summary>Issue "TorteFen in the CAD host": the host's calls Iface.Open and Iface.Close.</summary>
+''' <summary>The host's calls Iface.Open and Iface.Close.</summary>
 Public Class IfaceTests
 
     ''' <summary>Runs the action inside the modal dialog that Iface.Open shows, which is closed afterwards in any case; returns Open's result.</summary>

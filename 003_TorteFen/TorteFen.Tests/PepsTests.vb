@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports TorteFen
 
 ''' <summary>
-''' Issue "TorteFen in the CAD host": the CAD buttons of the dialog, through mdlPeps into the
+''' The CAD buttons of the dialog, through mdlPeps into the
 ''' PepsApiCSharp stand-in, read back from its command record.
 ''' </summary>
 Public Class PepsTests
